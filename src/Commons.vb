@@ -1302,7 +1302,7 @@ Module Commons
    ' Returns:    Nothing
    '   
    ' ******************************************************************************
-   Friend Sub p_SetToolTip(oTip As ToolTip, oControl As Control, sText As String)
+   Friend Sub p_SetToolTip(oTip As ToolTip, oControl As System.Windows.Forms.Control, sText As String)
       ' When tips are off nothing is changed, so tips already set on the control remain.
       If OOptions.ShowToolTips Then
          With oTip

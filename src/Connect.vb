@@ -74,7 +74,7 @@ Public Class Connect
         p_ModalSplash(False, False)
         ' Leaving here keeps flg_connected False, so no ribbons are created and disconnection
         ' only drops the host reference.
-        If Not OOptions.License(17) Then Exit Sub ''Add-in not licensed
+        If Not OOptions.License.HasUsableLicense(17) Then Exit Sub ''Add-in not licensed
 
         isoMap_Ribbon_Help = New ISO_Ribbon_data.iso_ribbon_help(applicationObject)
         isoMap_Ribbon = New ISO_Ribbon_data.iso_ribbon_desktop_file(applicationObject)

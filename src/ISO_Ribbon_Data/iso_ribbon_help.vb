@@ -87,7 +87,7 @@ Namespace ISO_Ribbon_Data
         ''' <summary>
         ''' About is shown checked while an update is flagged available, and it is always enabled.
         ''' </summary>
-        Public Sub cmdOPTiQUdpdate_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean)
+        Public Sub cmdOPTiQUdpdate_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles cmdOPTiQUdpdate.UpdateState
             Try
                 If My.Settings.settUpdateAvailable Then
                     pChecked = True
@@ -100,11 +100,11 @@ Namespace ISO_Ribbon_Data
             End Try
         End Sub
 
-        Public Sub cmdOPTiQUdpdate_Click()
+        Public Sub cmdOPTiQUdpdate_Click() Handles cmdOPTiQUdpdate.Click
             Commons.p_ModalSplash(True, False)
         End Sub
 
-        Public Sub _cOqupdateCmd1_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean)
+        Public Sub _cOqupdateCmd1_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqupdateCmd1.UpdateState
             Try
                 pChecked = False
                 pEnabled = True
@@ -113,11 +113,11 @@ Namespace ISO_Ribbon_Data
             End Try
         End Sub
 
-        Public Sub _cOqupdateCmd1_Click()
+        Public Sub _cOqupdateCmd1_Click() Handles _cOqupdateCmd1.Click
             System.Diagnostics.Process.Start("http://support.vendor.example/help-guides/opti-q/")
         End Sub
 
-        Public Sub _cOqupdateCmd2_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean)
+        Public Sub _cOqupdateCmd2_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqupdateCmd2.UpdateState
             Try
                 ' Count is used as a Boolean, so any open document enables the button. With no
                 ' document only pChecked is cleared, and pEnabled keeps the value passed in.
@@ -131,7 +131,7 @@ Namespace ISO_Ribbon_Data
             End Try
         End Sub
 
-        Public Sub _cOqupdateCmd2_Click()
+        Public Sub _cOqupdateCmd2_Click() Handles _cOqupdateCmd2.Click
             ' The toggle state lives in HKCU\Software\Opti-Q\Desktop as "1" (guide shown) or "0"
             ' (hidden). If the value is missing, GetValue returns Nothing, neither branch runs and
             ' nothing changes.
@@ -167,7 +167,7 @@ Namespace ISO_Ribbon_Data
         ''' Settings is enabled only when the Desktop Path value is set. A missing value is Nothing,
         ''' which compares equal to "" in VB.
         ''' </summary>
-        Public Sub _cOqupdateCmd3_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean)
+        Public Sub _cOqupdateCmd3_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqupdateCmd3.UpdateState
             Try
                 Dim subKeUpdate As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
                 Dim DesktopPath As String = subKeUpdate.GetValue("Path")
@@ -185,7 +185,7 @@ Namespace ISO_Ribbon_Data
         ''' On OK, opens "OQ Desktop Dashboard.mmap" in the Desktop Path folder and relinks the
         ''' three topics whose text matches exactly, then saves and closes the map.
         ''' </summary>
-        Public Sub _cOqupdateCmd3_Click()
+        Public Sub _cOqupdateCmd3_Click() Handles _cOqupdateCmd3.Click
             Dim frmSettings As New frm_settings
             If frmSettings.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 ' OpenSubKey returns Nothing when the key is absent. The Desktop key is expected
@@ -228,7 +228,7 @@ Namespace ISO_Ribbon_Data
             End If
         End Sub
 
-        Public Sub _cOqupdateCmd4_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean)
+        Public Sub _cOqupdateCmd4_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqupdateCmd4.UpdateState
             Try
                 pChecked = False
                 pEnabled = True
@@ -237,7 +237,7 @@ Namespace ISO_Ribbon_Data
             End Try
         End Sub
 
-        Public Sub _cOqupdateCmd4_Click()
+        Public Sub _cOqupdateCmd4_Click() Handles _cOqupdateCmd4.Click
             Try
                 System.Diagnostics.Process.Start("http://www.vendor.example")
             Catch ex As Exception
@@ -245,7 +245,7 @@ Namespace ISO_Ribbon_Data
             End Try
         End Sub
 
-        Public Sub _cOqupdateCmd5_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean)
+        Public Sub _cOqupdateCmd5_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqupdateCmd5.UpdateState
             ' The caption is rewritten on every refresh while an update is flagged. Once hidden,
             ' this command is never made visible again by this class.
             If My.Settings.settUpdateAvailable Then
@@ -257,7 +257,7 @@ Namespace ISO_Ribbon_Data
             pEnabled = True
         End Sub
 
-        Public Sub _cOqupdateCmd5_Click()
+        Public Sub _cOqupdateCmd5_Click() Handles _cOqupdateCmd5.Click
             Try
                 System.Diagnostics.Process.Start("http://www.vendor.example/downloads/")
             Catch ex As Exception

@@ -1,0 +1,120 @@
+Imports Extensibility
+Imports Mindjet.MindManager.Interop
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' What the tests share: a clean registry and settings, the templates installed where the add-in
+''' looks for them, the add-in loaded into the host stand-in as the host loads it, and its
+''' commands found and clicked as the host's ribbon does.
+''' </summary>
+Friend Module TestSupport
+
+    Friend Const Resources As String = "\BrimeVia\OPTi-Q\Opti-Q Data\Resources"
+
+    Friend Sub ResetState()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Opti-Q", False)
+        Registry.CurrentUser.DeleteSubKeyTree("Software\Mindjet", False)
+        ISO_MAPS.My.MySettings.Default.Reset()
+        My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BrimeVia"), "\BrimeVia", True)
+    End Sub
+
+    ''' <summary>A fresh host with the add-in connected; the startup splash is closed with Continue.</summary>
+    Friend Function LoadAddIn(Optional ByRef addin As ISO_MAPS.Connect = Nothing) As Application
+        Dim app As New Application
+        addin = New ISO_MAPS.Connect
+        Using New DialogAnswers(Sub(f) CType(f, ISO_MAPS.FrmSplash).btnContinue.PerformClick())
+            addin.OnConnection(app, ext_ConnectMode.ext_cm_Startup, Nothing, Nothing)
+        End Using
+        Return app
+    End Function
+
+    Friend Function FindCommand(ByVal app As Application, ByVal name As String) As Command
+        Return AllControls(app).First(Function(c) c.Command IsNot Nothing AndAlso c.Command.Name = name).Command
+    End Function
+
+    Friend Function AllControls(ByVal app As Application) As IEnumerable(Of Control)
+        Return From tab In app.Ribbon.Tabs, g In tab.Groups, c In g.GroupControls, x In {c}.Concat(c.Controls) Select x
+    End Function
+
+    Friend Function IsEnabled(ByVal command As Command) As Boolean
+        Dim enabled, checked As Boolean
+        command.QueryState(enabled, checked)
+        Return enabled
+    End Function
+
+    Friend Function IsChecked(ByVal command As Command) As Boolean
+        Dim enabled, checked As Boolean
+        command.QueryState(enabled, checked)
+        Return checked
+    End Function
+
+    Friend Function NewFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "isomaps-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    Friend Function TopicNamed(ByVal doc As Document, ByVal text As String) As Topic
+        Return doc.Range(MmRange.mmRangeAllTopics).First(Function(t) t.Text = text)
+    End Function
+
+End Module
+
+''' <summary>
+''' Answers, in order, the modal dialogs that open while it is alive, as a user would; a dialog
+''' with no answer left is cancelled and noted in Unexpected, so that a test fails instead of
+''' hanging.
+''' </summary>
+Friend Class DialogAnswers
+    Implements IDisposable
+    Private ReadOnly _answers As Queue(Of Action(Of Form))
+    Private ReadOnly _answered As New HashSet(Of Form)
+    Private WithEvents _timer As New Timer With {.Interval = 50}
+    Friend ReadOnly Captions As New List(Of String)
+    Friend ReadOnly Unexpected As New List(Of String)
+
+    Friend Sub New(ParamArray answers() As Action(Of Form))
+        _answers = New Queue(Of Action(Of Form))(answers)
+        _timer.Start()
+    End Sub
+
+    Friend Shared ReadOnly Yes As Action(Of Form) = Sub(f) f.DialogResult = DialogResult.Yes
+    Friend Shared ReadOnly No As Action(Of Form) = Sub(f) f.DialogResult = DialogResult.No
+    Friend Shared ReadOnly OK As Action(Of Form) = Sub(f) f.DialogResult = DialogResult.OK
+
+    ''' <summary>Picks the folder in a folder browser and presses OK.</summary>
+    Friend Shared Function Folder(ByVal path As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim owner = f.GetType().GetField("owner", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                   CType(owner, FolderBrowserDialog).SelectedPath = path
+                   f.DialogResult = DialogResult.OK
+               End Sub
+    End Function
+
+    Friend ReadOnly Property Pending As Integer
+        Get
+            Return _answers.Count
+        End Get
+    End Property
+
+    Private Sub Answer() Handles _timer.Tick
+        For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Reverse()
+            If f.Modal AndAlso f.Visible AndAlso Not _answered.Contains(f) Then
+                _answered.Add(f)
+                Captions.Add(f.Text)
+                If _answers.Count > 0 Then
+                    _answers.Dequeue()(f)
+                Else
+                    Unexpected.Add(f.Text)
+                    f.DialogResult = DialogResult.Cancel
+                End If
+                Return
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _timer.Stop()
+    End Sub
+End Class
