@@ -39,7 +39,7 @@ Public Class frm_create_desktop
         RegKey.SetValue("Date", DateCreated)
         RegKey.SetValue("Path", DesktopPath)
 
-        RegKey.SetValue("Qguide", Qguide)
+        RegKey.SetValue("QGuide", Qguide)
         Dim Qpath As String = DesktopPath
         RegKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Default") ''High Level
         RegKey.SetValue("QualityManual", DesktopPath & "OQ Manual.mmap")

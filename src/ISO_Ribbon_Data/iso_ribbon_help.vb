@@ -141,8 +141,7 @@ Namespace ISO_Ribbon_Data
             Dim Visible As String = subKequide.GetValue("QGuide")
 
             ' Visible was read once before this point, so only one of the two branches can run per
-            ' click. Registry value names are case-insensitive, so "Qguide" written below is the
-            ' same value as "QGuide" read above.
+            ' click. The value is written back under the same name, "QGuide", that it is read from.
             If Visible = "1" Then
                 For Each DesktopTopic In DesktopDocument.Range(Mindjet.MindManager.Interop.MmRange.mmRangeAllTopics, True)
                     ' Summary, callout and floating topics make up the quick guide, and filtering
@@ -151,7 +150,7 @@ Namespace ISO_Ribbon_Data
                         DesktopTopic.Filtered = True
                     End If
                 Next
-                subKequide.SetValue("Qguide", "0")
+                subKequide.SetValue("QGuide", "0")
             End If
             If Visible = "0" Then
                 For Each DesktopTopic In DesktopDocument.Range(Mindjet.MindManager.Interop.MmRange.mmRangeAllTopics, True)
@@ -159,7 +158,7 @@ Namespace ISO_Ribbon_Data
                         DesktopTopic.Filtered = False
                     End If
                 Next
-                subKequide.SetValue("Qguide", "1")
+                subKequide.SetValue("QGuide", "1")
             End If
         End Sub
 
