@@ -49,6 +49,22 @@ Friend Module TestSupport
         Return checked
     End Function
 
+    ''' <summary>Creates a desktop for the company under a new folder, through the Create command
+    ''' and its dialogs, and returns the desktop's folder.</summary>
+    Friend Function CreateDesktop(ByVal app As Application, ByVal company As String) As String
+        Dim parent As String = NewFolder()
+        Using New DialogAnswers(Sub(f)
+                                    Dim form As ISO_MAPS.frm_create_desktop = CType(f, ISO_MAPS.frm_create_desktop)
+                                    form.CoName.Text = company
+                                    form.CreatedBy.Text = "Ann Author"
+                                    form.SaveLocationButton.PerformClick()
+                                    form.CreateButton.PerformClick()
+                                End Sub, DialogAnswers.Folder(parent), DialogAnswers.OK)
+            FindCommand(app, "Create").Execute()
+        End Using
+        Return Path.Combine(parent, "QMS-" & company)
+    End Function
+
     Friend Function NewFolder() As String
         Dim folder As String = Path.Combine(Path.GetTempPath(), "isomaps-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
@@ -92,6 +108,15 @@ Friend Class DialogAnswers
                End Sub
     End Function
 
+    ''' <summary>A dialog shown again, once hidden, is answered again.</summary>
+    Private Sub Forget(ByVal sender As Object, ByVal e As EventArgs)
+        Dim f As Form = CType(sender, Form)
+        If Not f.Visible Then
+            _answered.Remove(f)
+            RemoveHandler f.VisibleChanged, AddressOf Forget
+        End If
+    End Sub
+
     Friend ReadOnly Property Pending As Integer
         Get
             Return _answers.Count
@@ -102,9 +127,12 @@ Friend Class DialogAnswers
         For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Reverse()
             If f.Modal AndAlso f.Visible AndAlso Not _answered.Contains(f) Then
                 _answered.Add(f)
+                AddHandler f.VisibleChanged, AddressOf Forget
                 Captions.Add(f.Text)
                 If _answers.Count > 0 Then
-                    _answers.Dequeue()(f)
+                    ' Posted, so that a dialog the answer opens is answered too while it waits.
+                    Dim answer As Action(Of Form) = _answers.Dequeue()
+                    f.BeginInvoke(New Action(Sub() answer(f)))
                 Else
                     Unexpected.Add(f.Text)
                     f.DialogResult = DialogResult.Cancel
@@ -116,5 +144,6 @@ Friend Class DialogAnswers
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _timer.Stop()
+        Assert.Empty(Unexpected)
     End Sub
 End Class
