@@ -18,7 +18,7 @@ Public Class frm_settings
         Label7.Text = ("The module below can be used to tell CalriDex" & Chr(153) & " where alternative documents/repositories are located." & ControlChars.CrLf _
         & "The Reset to Defaults button will set the locations back to those at the time of installation.")
 
-    Dim loc As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CalriDex\Application\Paths\Custom")
+    Dim loc As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
     TextBox1.Text = loc.GetValue("QualityManual")
     TextBox2.Text = loc.GetValue("QualityPolicy")
     TextBox3.Text = loc.GetValue("QualityOrganisation")
@@ -33,20 +33,20 @@ Public Class frm_settings
 
         If MsgBox("This will RESET the current path settings to the default. Do you wish to continue?", MsgBoxStyle.YesNo, "Confirm Reset") = MsgBoxResult.Yes Then
 
-            Dim projPath As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CalriDex\Desktop")
+            Dim projPath As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
             Dim sPath As String = projPath.GetValue("Path")
 
 
             ' ToString on a missing value fails before any custom value is changed, so each of the
             ' three defaults must be present.
-            Dim vPaths As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CalriDex\Application\Paths\Default")
+            Dim vPaths As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Default")
 
             TextBox1.Text = vPaths.GetValue("QualityManual").ToString
             TextBox2.Text = vPaths.GetValue("QualityPolicy").ToString
             TextBox3.Text = vPaths.GetValue("QualityOrganisation").ToString
 
             ' Custom is overwritten before the XML is built so the file records the reset values.
-            Dim cPaths As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CalriDex\Application\Paths\Custom")
+            Dim cPaths As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
             cPaths.SetValue("QualityManual", TextBox1.Text)
             cPaths.SetValue("QualityPolicy", TextBox2.Text)
             cPaths.SetValue("QualityOrganisation", TextBox3.Text)
@@ -63,7 +63,7 @@ Public Class frm_settings
             ' details, six defaults, six customs.
             Dim xPrj As XmlElement = doc.CreateElement("OPTI-Project")
 
-            Dim Details As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CalriDex\Desktop")
+            Dim Details As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
 
             CompanyName = doc.CreateElement("CompanyName")
             CompanyName.InnerText = Details.GetValue("Company").ToString()
@@ -84,7 +84,7 @@ Public Class frm_settings
             ' Paths (Default)
             ''''''''''''''''''''''''''''''
 
-            Dim RDetails As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CalriDex\Application\Paths\Default")
+            Dim RDetails As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Default")
 
             dQualityManual = doc.CreateElement("dQualityManualPath")
             dQualityManual.InnerText = RDetails.GetValue("QualityManual").ToString()
@@ -110,7 +110,7 @@ Public Class frm_settings
             ' Paths (Custom)
             ''''''''''''''''''''''''''''''
 
-            Dim CDetails As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CalriDex\Application\Paths\Custom")
+            Dim CDetails As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
 
             cQualityManual = doc.CreateElement("cQualityManualPath")
             cQualityManual.InnerText = CDetails.GetValue("QualityManual").ToString()
@@ -176,13 +176,13 @@ Public Class frm_settings
     ' DialogResult OK, so when the form is shown with ShowDialog it closes after this handler
     ' whatever the answer.
     If MsgBox("You are about to update the current project settings. Do you wish to continue?", MsgBoxStyle.YesNoCancel, "CalriDex" & Chr(153) & " Notifcation") = MsgBoxResult.Yes Then
-      Dim projPath As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\CalriDex\Desktop")
+      Dim projPath As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
       ' The Desktop key and its Path value must already exist. This folder is where
       ' QMS-Properties.xml is written.
       Dim sPath As String = projPath.GetValue("Path")
             ' The registry must be written before the XML is built, because the c* elements below
             ' read their values back from the Custom key, not from the text boxes.
-            Dim cPaths As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CalriDex\Application\Paths\Custom")
+            Dim cPaths As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
             cPaths.SetValue("QualityManual", TextBox1.Text)
             cPaths.SetValue("QualityPolicy", TextBox2.Text)
             cPaths.SetValue("QualityOrganisation", TextBox3.Text)
@@ -198,7 +198,7 @@ Public Class frm_settings
 
             Dim xPrj As XmlElement = doc.CreateElement("OPTI-Project")
 
-            Dim Details As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CalriDex\Desktop")
+            Dim Details As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
 
             CompanyName = doc.CreateElement("CompanyName")
             CompanyName.InnerText = Details.GetValue("Company").ToString()
@@ -219,7 +219,7 @@ Public Class frm_settings
             ' Paths (Default)
             ''''''''''''''''''''''''''''''
 
-            Dim RDetails As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CalriDex\Application\Paths\Default")
+            Dim RDetails As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Default")
 
             dQualityManual = doc.CreateElement("dQualityManualPath")
             dQualityManual.InnerText = RDetails.GetValue("QualityManual").ToString()
@@ -243,7 +243,7 @@ Public Class frm_settings
             ' Paths (Custom)
             ''''''''''''''''''''''''''''''
 
-            Dim CDetails As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CalriDex\Application\Paths\Custom")
+            Dim CDetails As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
 
             cQualityManual = doc.CreateElement("cQualityManualPath")
             cQualityManual.InnerText = CDetails.GetValue("QualityManual").ToString()
