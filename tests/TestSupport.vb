@@ -88,6 +88,7 @@ Friend Class DialogAnswers
     Private ReadOnly _answered As New HashSet(Of Form)
     Private WithEvents _timer As New Timer With {.Interval = 50}
     Friend ReadOnly Captions As New List(Of String)
+    Friend ReadOnly Messages As New List(Of String)
     Friend ReadOnly Unexpected As New List(Of String)
 
     Friend Sub New(ParamArray answers() As Action(Of Form))
@@ -129,6 +130,8 @@ Friend Class DialogAnswers
                 _answered.Add(f)
                 AddHandler f.VisibleChanged, AddressOf Forget
                 Captions.Add(f.Text)
+                Dim text = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                If text IsNot Nothing Then Messages.Add(CStr(text.GetValue(f)))
                 If _answers.Count > 0 Then
                     ' Posted, so that a dialog the answer opens is answered too while it waits.
                     Dim answer As Action(Of Form) = _answers.Dequeue()

@@ -18,19 +18,15 @@ Namespace Host
             Dim app As New Mindjet.MindManager.Interop.Application
             Dim addin As IDTExtensibility2 = CType(CreateObject("ISO_MAPS.Connect"), IDTExtensibility2)
             Dim custom As System.Array = New Object() {}
-            Try
-                addin.OnConnection(app, ext_ConnectMode.ext_cm_Startup, Nothing, custom)
-            Catch ex As Exception
-                MessageBox.Show(ex.ToString, "Add-in error")
-            End Try
+            For Each start As Action In {Sub() addin.OnConnection(app, ext_ConnectMode.ext_cm_Startup, Nothing, custom),
+                                         Sub() addin.OnStartupComplete(custom)}
+                Try
+                    start()
+                Catch ex As Exception
+                    MessageBox.Show(ex.ToString, "Add-in error")
+                End Try
+            Next
             Dim window As New HostForm(app)
-            AddHandler window.Shown, Sub()
-                                         Try
-                                             addin.OnStartupComplete(custom)
-                                         Catch ex As Exception
-                                             MessageBox.Show(ex.ToString, "Add-in error")
-                                         End Try
-                                     End Sub
             AddHandler window.FormClosed, Sub() Unload(addin, custom)
             System.Windows.Forms.Application.Run(window)
         End Sub
@@ -50,7 +46,7 @@ Namespace Host
         Inherits Form
         Private ReadOnly _app As Mindjet.MindManager.Interop.Application
         Private ReadOnly _ribbon As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
-        Private ReadOnly _maps As New ListBox With {.Dock = DockStyle.Left, .Width = 220}
+        Private ReadOnly _maps As New ListBox With {.Dock = DockStyle.Fill}
         Private ReadOnly _topics As New TreeView With {.Dock = DockStyle.Fill, .HideSelection = False}
         Private ReadOnly _timer As New Timer With {.Interval = 1000}
         Private ReadOnly _buttons As New List(Of KeyValuePair(Of Object, Command))
@@ -60,8 +56,13 @@ Namespace Host
             _app = app
             Text = app.Name & " (host stand-in)"
             Size = New Size(1260, 780)
+            Dim save As New Button With {.Text = "Save map", .Dock = DockStyle.Bottom, .Name = "SaveMap"}
+            AddHandler save.Click, Sub() _app.ActiveDocument?.Save()
+            Dim left As New Panel With {.Dock = DockStyle.Left, .Width = 220}
+            left.Controls.Add(_maps)
+            left.Controls.Add(save)
             Controls.Add(_topics)
-            Controls.Add(_maps)
+            Controls.Add(left)
             Controls.Add(_ribbon)
             For Each tab As RibbonTab In app.Ribbon.Tabs
                 _ribbon.Controls.Add(New Label With {.Text = tab.Caption, .AutoSize = True, .Font = New Font(Font, FontStyle.Bold)})
