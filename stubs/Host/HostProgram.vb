@@ -15,6 +15,7 @@ Namespace Host
         ''' host's own folder.</summary>
         Public Sub Main()
             System.Windows.Forms.Application.EnableVisualStyles()
+            AddHandler System.Windows.Forms.Application.ThreadException, Sub(s, e) MessageBox.Show(e.Exception.ToString, "Add-in error")
             Dim app As New Mindjet.MindManager.Interop.Application
             Dim addin As IDTExtensibility2 = CType(CreateObject("ISO_MAPS.Connect"), IDTExtensibility2)
             Dim custom As System.Array = New Object() {}
@@ -56,11 +57,14 @@ Namespace Host
             _app = app
             Text = app.Name & " (host stand-in)"
             Size = New Size(1260, 780)
-            Dim save As New Button With {.Text = "Save map", .Dock = DockStyle.Bottom, .Name = "SaveMap"}
+            Dim save As New Button With {.Text = "Save map", .Dock = DockStyle.Bottom}
+            Dim close As New Button With {.Text = "Close map", .Dock = DockStyle.Bottom}
             AddHandler save.Click, Sub() _app.ActiveDocument?.Save()
+            AddHandler close.Click, Sub() _app.ActiveDocument?.Close()
             Dim left As New Panel With {.Dock = DockStyle.Left, .Width = 220}
             left.Controls.Add(_maps)
             left.Controls.Add(save)
+            left.Controls.Add(close)
             Controls.Add(_topics)
             Controls.Add(left)
             Controls.Add(_ribbon)
