@@ -41,12 +41,8 @@ Namespace Mindjet.MindManager.Interop
     End Class
 
     Public Class Commands
-        Private ReadOnly _items As New List(Of Command)
-
         Public Function Add(ByVal progId As String, ByVal name As String) As Command
-            Dim c As New Command(name)
-            _items.Add(c)
-            Return c
+            Return New Command(name)
         End Function
     End Class
 
