@@ -30,11 +30,8 @@ Friend Module TestSupport
     End Function
 
     Friend Function FindCommand(ByVal app As Application, ByVal name As String) As Command
-        Return AllControls(app).First(Function(c) c.Command IsNot Nothing AndAlso c.Command.Name = name).Command
-    End Function
-
-    Friend Function AllControls(ByVal app As Application) As IEnumerable(Of Control)
-        Return From tab In app.Ribbon.Tabs, g In tab.Groups, c In g.GroupControls, x In {c}.Concat(c.Controls) Select x
+        Return (From tab In app.Ribbon.Tabs, g In tab.Groups, c In g.GroupControls, x In {c}.Concat(c.Controls)
+                Where x.Command IsNot Nothing AndAlso x.Command.Name = name Select x.Command).First()
     End Function
 
     Friend Function IsEnabled(ByVal command As Command) As Boolean
@@ -117,12 +114,6 @@ Friend Class DialogAnswers
             RemoveHandler f.VisibleChanged, AddressOf Forget
         End If
     End Sub
-
-    Friend ReadOnly Property Pending As Integer
-        Get
-            Return _answers.Count
-        End Get
-    End Property
 
     Private Sub Answer() Handles _timer.Tick
         For Each f As Form In System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Reverse()

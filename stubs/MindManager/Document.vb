@@ -199,7 +199,7 @@ Namespace Mindjet.MindManager.Interop
             End Get
         End Property
 
-        Public ReadOnly Property IsCentralTopic As Boolean
+        Private ReadOnly Property IsCentralTopic As Boolean
             Get
                 Return Element.Parent.Name = "map" AndAlso Kind <> "floating"
             End Get
