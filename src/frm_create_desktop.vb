@@ -20,12 +20,17 @@ Public Class frm_create_desktop
         DateCreated = CreationDate.Value.ToShortDateString()
         CompName = CoName.Text
         Author = CreatedBy.Text
+        If DesktopPath = "" Then
+            MsgBox("Please choose where to save the desktop.", MsgBoxStyle.Exclamation, "OPTi-Q" & Chr(153) & " Information")
+            Me.DialogResult = Windows.Forms.DialogResult.None
+            Exit Sub
+        End If
         CreateRegistryEntries()
     End Sub
     Public Sub SaveLocationButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveLocationButton.Click
 
-        FolderBrowserDialog1.ShowDialog()
-        ' Built from the company name at browse time: C:\Docs with company Acme gives
+        If FolderBrowserDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
+        ' Built from the company name, here and again when it changes: C:\Docs with company Acme gives
         ' C:\Docs\QMS-Acme\, whose trailing backslash lets the file names below be appended
         ' directly.
         DesktopPath = FolderBrowserDialog1.SelectedPath & "\QMS-" & CompName & "\"
@@ -41,6 +46,7 @@ Public Class frm_create_desktop
 
         RegKey.SetValue("QGuide", Qguide)
         Dim Qpath As String = DesktopPath
+        RegKey.Close()
         RegKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Default") ''High Level
         RegKey.SetValue("QualityManual", DesktopPath & "OQ Manual.mmap")
         RegKey.SetValue("QualityPolicy", DesktopPath & "QMSQP.doc")
@@ -48,6 +54,7 @@ Public Class frm_create_desktop
         RegKey.SetValue("QualityProcedures", DesktopPath & "OQ Procedures Dashboard.mmap")
         RegKey.SetValue("QualityWorkInstructions", DesktopPath & "OQ Work Instructions Dashboard.mmap")
         RegKey.SetValue("QualityReports", DesktopPath & "OQ Reports Dashboard.mmap")
+        RegKey.Close()
 
         ' Every new desktop resets the custom paths to empty, overwriting any set earlier.
         RegKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom") ''High Level
@@ -57,12 +64,17 @@ Public Class frm_create_desktop
         RegKey.SetValue("QualityProcedures", "")
         RegKey.SetValue("QualityWorkInstructions", "")
         RegKey.SetValue("QualityReports", "")
+        RegKey.Close()
     End Sub
 
     ''' <summary>
-    ''' Keeps CompName current so a name typed before browsing reaches the save path.
+    ''' Keeps CompName current so a name typed before or after browsing reaches the save path.
     ''' </summary>
     Private Sub CoName_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CoName.TextChanged
         CompName = CoName.Text
+        If DesktopPath <> "" Then
+            DesktopPath = FolderBrowserDialog1.SelectedPath & "\QMS-" & CompName & "\"
+            SaveLocation.Text = DesktopPath
+        End If
     End Sub
 End Class

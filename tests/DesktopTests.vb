@@ -39,6 +39,49 @@ Public Class DesktopTests
     End Sub
 
     <Fact>
+    Public Sub CreateAsksForALocationAndFollowsTheNameTypedAfterBrowsing()
+        Dim parent As String = NewFolder()
+        Using answers As New DialogAnswers(Sub(f)
+                                               Dim form As ISO_MAPS.frm_create_desktop = CType(f, ISO_MAPS.frm_create_desktop)
+                                               form.CoName.Text = "Acme"
+                                               form.CreateButton.PerformClick()
+                                               form.SaveLocationButton.PerformClick()
+                                               form.SaveLocationButton.PerformClick()
+                                               form.CoName.Text = "Bolt"
+                                               form.CreateButton.PerformClick()
+                                           End Sub, DialogAnswers.OK, DialogAnswers.Cancel, DialogAnswers.Folder(parent), DialogAnswers.OK)
+            FindCommand(_app, "Create").Execute()
+            Assert.Equal("Please choose where to save the desktop.", answers.Messages(0))
+        End Using
+
+        Assert.Equal(parent & "\QMS-Bolt\", Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop").GetValue("Path"))
+        Assert.True(File.Exists(Path.Combine(parent, "QMS-Bolt", "OQ Manual.mmap")))
+        Assert.False(Directory.Exists(Path.Combine(parent, "QMS-Acme")))
+    End Sub
+
+    <Fact>
+    Public Sub OpenArchiveAndDeleteRunWithNoDesktopRegistered()
+        Using New DialogAnswers(DialogAnswers.Cancel)
+            FindCommand(_app, "Open").Execute()
+        End Using
+        Assert.Null(Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop"))
+        Assert.Equal(0, _app.Documents.Count)
+
+        Dim source As String = NewFolder()
+        Dim target As String = NewFolder()
+        File.WriteAllText(Path.Combine(source, "a.txt"), "a")
+        Using New DialogAnswers(DialogAnswers.Yes, DialogAnswers.Folder(source), DialogAnswers.Folder(target), DialogAnswers.OK)
+            FindCommand(_app, "Archive").Execute()
+        End Using
+        Assert.True(File.Exists(Path.Combine(target, "QMS--Archive", "a.txt")))
+
+        Using answers As New DialogAnswers(DialogAnswers.No)
+            FindCommand(_app, "Delete").Execute()
+            Assert.Equal("OPTi-Q" & Chr(153) & " Information", answers.Captions(0))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OpenStoresThePathOpensTheDashboardAndReadsThePropertiesBack()
         Dim desktop As String = CreateDesktop(_app, "Acme")
         Dim other As String = CreateDesktop(_app, "Bolt")
@@ -58,8 +101,9 @@ Public Class DesktopTests
         Dim desktop As String = CreateDesktop(_app, "Acme")
         File.Delete(Path.Combine(desktop, "QMS-Properties.xml"))
         Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop").SetValue("Company", "Kept")
-        Using New DialogAnswers(DialogAnswers.Folder(desktop))
+        Using answers As New DialogAnswers(DialogAnswers.Folder(desktop), DialogAnswers.OK)
             FindCommand(_app, "Open").Execute()
+            Assert.StartsWith("Error: ", answers.Messages(0))
         End Using
 
         Assert.Equal("Kept", Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop").GetValue("Company"))

@@ -96,6 +96,7 @@ Friend Class DialogAnswers
     Friend Shared ReadOnly Yes As Action(Of Form) = Sub(f) f.DialogResult = DialogResult.Yes
     Friend Shared ReadOnly No As Action(Of Form) = Sub(f) f.DialogResult = DialogResult.No
     Friend Shared ReadOnly OK As Action(Of Form) = Sub(f) f.DialogResult = DialogResult.OK
+    Friend Shared ReadOnly Cancel As Action(Of Form) = Sub(f) f.DialogResult = DialogResult.Cancel
 
     ''' <summary>Picks the folder in a folder browser and presses OK.</summary>
     Friend Shared Function Folder(ByVal path As String) As Action(Of Form)

@@ -394,12 +394,12 @@ Namespace ISO_Ribbon_Data
 		Public Sub openIMdesktop_Click() Handles openIMdesktop.Click
 			Dim desktop As RegistryKey
 			desktop = Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
-			DesktopPath = CStr(desktop.GetValue("Path"))
+			DesktopPath = CStr(desktop?.GetValue("Path"))
 
 
 			Dim openDesktop As New FolderBrowserDialog
 			openDesktop.Description = "Please select the Root folder for the QMS you wish to open in OPTi-Q" & Chr(153)
-			openDesktop.ShowDialog()
+			If openDesktop.ShowDialog() <> DialogResult.OK Then Exit Sub
 			DesktopPath = openDesktop.SelectedPath
 			desktop = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
 			' The chosen folder becomes the current desktop path before the dashboard is opened
@@ -485,7 +485,7 @@ Namespace ISO_Ribbon_Data
 
 				Next
 			Catch ex As Exception
-				Console.Write(ex.ToString)
+				HandleError(ex)
 			End Try
 
 		End Sub
@@ -514,7 +514,7 @@ Namespace ISO_Ribbon_Data
 
 			Dim key As RegistryKey = Registry.CurrentUser
 			Dim desktop As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
-			DesktopPath = CStr(desktop.GetValue("Path"))
+			DesktopPath = CStr(desktop?.GetValue("Path"))
 			If DesktopPath = "" Then
 				If MsgBox("There is currently no OPTi-Q" & Chr(153) & " desktop to delete." & vbNewLine & _
 				"Do you wish to locate the desktop manually?", MsgBoxStyle.YesNo, "OPTi-Q" & Chr(153) & " Information") = MsgBoxResult.Yes Then
@@ -575,7 +575,7 @@ Namespace ISO_Ribbon_Data
 
 			Dim desktop As RegistryKey
 			desktop = Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
-			CompName = CStr(desktop.GetValue("Company"))
+			CompName = CStr(desktop?.GetValue("Company"))
 			If MsgBox("This will allow you to archive or back-up your OPTi-Q" & Chr(153) & " desktop, do you wish to proceed?", MsgBoxStyle.YesNo, "OPTi-Q" & Chr(153) & " Confirmation") = MsgBoxResult.Yes Then
 				Dim sFol As String, tFol As String
 				Dim sFolBrowse As New FolderBrowserDialog
