@@ -57,6 +57,8 @@ Public Class DocumentsTests
         Assert.True(IsChecked(FindCommand(_app, "IMDesktop")))
         ' The policy is a document, handed to the shell, which Mono here does not have.
         Assert.Throws(Of ComponentModel.Win32Exception)(Sub() Click("IMqualityPolicy"))
+        Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop").SetValue("Path", "")
+        Assert.False(IsEnabled(FindCommand(_app, "IMqualityPolicy")))
     End Sub
 
     <Fact>
@@ -149,6 +151,22 @@ Public Class DocumentsTests
 
         Assert.False(File.Exists(Path.Combine(_desktop, "OQ Procedures", "QP01-Purchasing.doc")))
         Assert.DoesNotContain(_app.ActiveDocument.Range(MmRange.mmRangeAllTopics), Function(t) t.Text = "QP01-Purchasing")
+    End Sub
+
+    <Fact>
+    Public Sub DeleteFindsTheDocumentWhenNoOtherButtonWasClicked()
+        For Each dashboard In {"Procedures", "Work Instructions"}
+            Dim app As Application = LoadAddIn()
+            Dim doc As Document = app.Documents.Open(Path.Combine(_desktop, "OQ " & dashboard & " Dashboard.mmap"))
+            Dim topic As Topic = doc.CentralTopic.SubTopics(0).AddSubTopic("X01-Old")
+            topic.CreateHyperlink("\OQ " & dashboard & "\X01-Old.doc")
+            File.WriteAllText(Path.Combine(_desktop, "OQ " & dashboard, "X01-Old.doc"), "old")
+            doc.Selection.PrimaryTopic = topic
+            Using New DialogAnswers(DialogAnswers.Yes)
+                FindCommand(app, If(dashboard = "Procedures", "IMqualityProceduresDelete", "IMqualityWorkInstructionsDelete")).Execute()
+            End Using
+            Assert.False(File.Exists(Path.Combine(_desktop, "OQ " & dashboard, "X01-Old.doc")), dashboard)
+        Next
     End Sub
 
     <Fact>

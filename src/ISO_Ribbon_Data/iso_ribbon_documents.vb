@@ -208,6 +208,7 @@ Class iso_ribbon_documents
             ' in Visual Basic, so the button stays disabled until a desktop folder is registered.
             reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
             myPath = reg.GetValue("Path")
+            reg.Close()
             If myPath <> "" Then
                 pEnabled = True
             Else
@@ -249,6 +250,7 @@ Class iso_ribbon_documents
 
             reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
             myPath = reg.GetValue("Path")
+            reg.Close()
             If myPath <> "" Then
                 pEnabled = True
             Else
@@ -297,8 +299,8 @@ Class iso_ribbon_documents
     End Sub
     Sub IMqualityPolicy_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityPolicy.UpdateState
         Try
-            ' Always enabled and never checked, whether or not a desktop path is registered.
-            pEnabled = True
+            ' Enabled only while a desktop path is registered, and never checked.
+            pEnabled = CStr(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Opti-Q\Desktop", "Path", "")) <> ""
             pChecked = False
         Catch ex As Exception
             HandleError(ex)
@@ -329,6 +331,7 @@ Class iso_ribbon_documents
 
             reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
             myPath = reg.GetValue("Path")
+            reg.Close()
             If myPath <> "" Then
                 pEnabled = True
             Else
@@ -380,6 +383,7 @@ Class iso_ribbon_documents
 
             reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
             myPath = reg.GetValue("Path")
+            reg.Close()
             If myPath <> "" Then
                 pEnabled = True
             Else
@@ -459,8 +463,8 @@ Class iso_ribbon_documents
             Catch ex As Exception
                 MsgBox(ex.Message)
             End Try
-            frm.Dispose()
         End If
+        frm.Dispose()
     End Sub
     Sub IMqualityProceduresUpdate_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityProceduresUpdate.UpdateState
         Try
@@ -562,6 +566,7 @@ Class iso_ribbon_documents
             aTopic.CreateHyperlink("\OQ Procedures\" & aTopic.Text & "." & DocType)
             MsgBox("Procedure replaced", MsgBoxStyle.Information, "OPTi-Q" & Chr(153) & " Information")
         End If
+        frm.Dispose()
     End Sub
     Sub IMqualityProceduresDelete_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityProceduresDelete.UpdateState
         Try
@@ -590,6 +595,7 @@ Class iso_ribbon_documents
             doc = m_app.ActiveDocument
             aTopic = doc.Selection.PrimaryTopic
             sTopic = aTopic.Hyperlink.Address
+            DesktopPath = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Opti-Q\Desktop", "Path", "")
             If Not IsInsideFolder(DesktopPath, DesktopPath & sTopic) Then
                 MsgBox("The linked file is not inside the OPTi-Q" & Chr(153) & " desktop folder", MsgBoxStyle.Exclamation, "OPTi-Q" & Chr(153) & " Information")
                 Exit Sub
@@ -610,6 +616,7 @@ Class iso_ribbon_documents
 
             reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
             myPath = reg.GetValue("Path")
+            reg.Close()
             If myPath <> "" Then
                 pEnabled = True
             Else
@@ -675,8 +682,8 @@ Class iso_ribbon_documents
             aTopic = aTopic.AddSubTopic(DocMab & "-" & DocTitle)
             aTopic.CreateHyperlink(DocTarget)
             aTopic.Shape.SetTypes(Mindjet.MindManager.Interop.MmStandardTopicShape.mmStandardTopicShapeNone, Mindjet.MindManager.Interop.MmFloatingTopicShape.mmFloatingTopicShapeNone, Mindjet.MindManager.Interop.MmCalloutTopicShape.mmCalloutTopicShapeNone)
-            frm.Dispose()
         End If
+        frm.Dispose()
     End Sub
     Sub IMqualityWorkInstructionsRemove_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityWorkInstructionsRemove.UpdateState
         Try
@@ -748,6 +755,7 @@ Class iso_ribbon_documents
             aTopic.CreateHyperlink("\OQ Work Instructions\" & aTopic.Text & "." & DocType)
             MsgBox("Work Instruction replaced", MsgBoxStyle.Information, "OPTi-Q" & Chr(153) & " Information")
         End If
+        frm.Dispose()
     End Sub
 
     Sub IMqualityWorkInstructionsDelete_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityWorkInstructionsDelete.UpdateState
@@ -776,6 +784,7 @@ Class iso_ribbon_documents
             doc = m_app.ActiveDocument
             aTopic = doc.Selection.PrimaryTopic
             sTopic = aTopic.Hyperlink.Address
+            DesktopPath = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Opti-Q\Desktop", "Path", "")
             If Not IsInsideFolder(DesktopPath, DesktopPath & sTopic) Then
                 MsgBox("The linked file is not inside the OPTi-Q" & Chr(153) & " desktop folder", MsgBoxStyle.Exclamation, "OPTi-Q" & Chr(153) & " Information")
                 Exit Sub
@@ -795,6 +804,7 @@ Class iso_ribbon_documents
 
             reg = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
             myPath = reg.GetValue("Path")
+            reg.Close()
             If myPath <> "" Then
                 pEnabled = True
             Else
@@ -859,8 +869,8 @@ Class iso_ribbon_documents
             aTopic = aTopic.AddSubTopic(DocMab & "-" & DocTitle)
             aTopic.CreateHyperlink(DocTarget)
             aTopic.Shape.SetTypes(Mindjet.MindManager.Interop.MmStandardTopicShape.mmStandardTopicShapeNone, Mindjet.MindManager.Interop.MmFloatingTopicShape.mmFloatingTopicShapeNone, Mindjet.MindManager.Interop.MmCalloutTopicShape.mmCalloutTopicShapeNone)
-            frm.Dispose()
         End If
+        frm.Dispose()
     End Sub
     Sub IMQualityReportsRemove_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityReportsRemove.UpdateState
         Try
@@ -891,7 +901,7 @@ Class iso_ribbon_documents
         Dim aTopic As Mindjet.MindManager.Interop.Topic
         Dim regTime As Microsoft.Win32.RegistryKey
         regTime = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
-        Dim DocSource As String = regTime.GetValue("Source")
+        Dim DocSource As String = regTime?.GetValue("Source")
 
         Dim reg As Microsoft.Win32.RegistryKey
         reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
