@@ -280,10 +280,9 @@ Module Commons
       sText = sText.Replace(" " + vbCrLf, vbLf)
       sText = sText.Replace(vbCrLf, vbLf)
       sText = sText.Replace(vbLf, " ")
-      ' Indent is two spaces and Replace makes one non-overlapping pass. Two spaces become one,
-      ' three become two, and four become two. Trim runs first, so leading and trailing runs
+      ' Every run of two or more spaces becomes one. Trim runs first, so leading and trailing runs
       ' vanish entirely.
-      Return sText.Trim.Replace(Indent, " ")
+      Return Text.RegularExpressions.Regex.Replace(sText.Trim, " {2,}", " ")
    End Function
 #End Region ' Text manipulation
 
@@ -414,6 +413,7 @@ Module Commons
             kPosBreak = sText.LastIndexOf(" ", kPos + iColumns, iColumns, StringComparison.Ordinal)
             If kPosBreak < 0 Then
                kPosBreak = kPos + iColumns ' Accept overlength
+               sText = sText.Insert(kPosBreak, " ") ' so the linefeed below drops no character
             End If
             ' The linefeed overwrites the character at kPosBreak, so a found space disappears and
             ' the length is unchanged. Example at 10 columns: "aaaa bbbbbb cc" breaks at the space
@@ -666,6 +666,7 @@ Module Commons
          .Start()
          ' Blocks the calling thread for 250 ms after every launch.
          Threading.Thread.Sleep(250)
+         .Dispose()
       End With
 
    End Sub
@@ -701,6 +702,7 @@ Module Commons
          .StartInfo.Arguments = sArguments.Trim
          .Start()
          Threading.Thread.Sleep(250)
+         .Dispose()
       End With
 
    End Sub

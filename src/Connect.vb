@@ -48,6 +48,7 @@ Public Class Connect
 
     Sub OnDisconnection(ByVal RemoveMode As Extensibility.ext_DisconnectMode, ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnDisconnection
 
+        Regkey.Close()
         ' The ribbons exist only after a licensed connection; otherwise their fields are
         ' Nothing and must not be disposed.
         If flg_connected Then

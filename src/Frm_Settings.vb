@@ -22,6 +22,7 @@ Public Class frm_settings
     TextBox1.Text = loc.GetValue("QualityManual")
     TextBox2.Text = loc.GetValue("QualityPolicy")
     TextBox3.Text = loc.GetValue("QualityOrganisation")
+    loc.Close()
   End Sub
 
     ''' <summary>

@@ -6,7 +6,7 @@ Module MFirstInstallOrUpdate
             My.Settings.settOQLastUpdateDate = System.DateTime.UtcNow
             My.Settings.settOQVersion = Version.ToString
             My.Settings.Save()
-        ElseIf My.Settings.settOQVersion < Version.ToString Then
+        ElseIf New System.Version(My.Settings.settOQVersion) < New System.Version(Version) Then
             My.Settings.settOQVersion = Version.ToString
             My.Settings.settOQLastUpdateDate = System.DateTime.UtcNow
             My.Settings.Save()
@@ -16,9 +16,9 @@ Module MFirstInstallOrUpdate
 
     Public Sub CheckForT4MUpdate()
         Dim lastUpdateCheck As Date = My.Settings.settOQLastUpdateDate
-        ' A never-set Date shows as 01/01/0001. It is reset to now, so the 14-day wait starts from
+        ' A never-set Date is Date.MinValue. It is reset to now, so the 14-day wait starts from
         ' this run.
-        If lastUpdateCheck.ToString.Contains("01/01/0001") Then
+        If lastUpdateCheck = Date.MinValue Then
             lastUpdateCheck = System.DateTime.UtcNow
             My.Settings.settOQLastUpdateDate = lastUpdateCheck
             My.Settings.Save()

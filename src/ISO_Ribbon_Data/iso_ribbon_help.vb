@@ -160,6 +160,7 @@ Namespace ISO_Ribbon_Data
                 Next
                 subKequide.SetValue("QGuide", "1")
             End If
+            subKequide.Close()
         End Sub
 
         ''' <summary>
@@ -170,6 +171,7 @@ Namespace ISO_Ribbon_Data
             Try
                 Dim subKeUpdate As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
                 Dim DesktopPath As String = subKeUpdate.GetValue("Path")
+                subKeUpdate.Close()
                 If DesktopPath <> "" Then
                     pEnabled = True
                 Else
@@ -225,6 +227,7 @@ Namespace ISO_Ribbon_Data
                 mDocument.Save()
                 mDocument.Close()
             End If
+            frmSettings.Dispose()
         End Sub
 
         Public Sub _cOqupdateCmd4_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqupdateCmd4.UpdateState
