@@ -36,6 +36,7 @@ Public Class frm_settings
 
             Dim projPath As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
             Dim sPath As String = projPath.GetValue("Path")
+            projPath.Close()
 
 
             ' ToString on a missing value fails before any custom value is changed, so each of the
@@ -45,12 +46,14 @@ Public Class frm_settings
             TextBox1.Text = vPaths.GetValue("QualityManual").ToString
             TextBox2.Text = vPaths.GetValue("QualityPolicy").ToString
             TextBox3.Text = vPaths.GetValue("QualityOrganisation").ToString
+            vPaths.Close()
 
             ' Custom is overwritten before the XML is built so the file records the reset values.
             Dim cPaths As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
             cPaths.SetValue("QualityManual", TextBox1.Text)
             cPaths.SetValue("QualityPolicy", TextBox2.Text)
             cPaths.SetValue("QualityOrganisation", TextBox3.Text)
+            cPaths.Close()
 
             'Add to registry/properties file.
             Dim CompanyName, Author, Date_, Path, QGuide, cQualityManual, cQualityPolicy, cQualityOrg, cQualityProcedures, cQualityWorkInstructions, cQualityReports As XmlElement
@@ -80,6 +83,7 @@ Public Class frm_settings
 
             QGuide = doc.CreateElement("QGuide")
             QGuide.InnerText = Details.GetValue("QGuide").ToString()
+            Details.Close()
 
             ''''''''''''''''''''''''''''''
             ' Paths (Default)
@@ -106,6 +110,7 @@ Public Class frm_settings
 
             dQualityReports = doc.CreateElement("dQualityReports")
             dQualityReports.InnerText = RDetails.GetValue("QualityReports").ToString()
+            RDetails.Close()
 
             ''''''''''''''''''''''''''''''
             ' Paths (Custom)
@@ -130,6 +135,7 @@ Public Class frm_settings
 
             cQualityReports = doc.CreateElement("cQualityReports")
             cQualityReports.InnerText = CDetails.GetValue("QualityReports").ToString()
+            CDetails.Close()
 
             xPrj.AppendChild(CompanyName)
             xPrj.AppendChild(Author)
@@ -181,12 +187,14 @@ Public Class frm_settings
       ' The Desktop key and its Path value must already exist. This folder is where
       ' QMS-Properties.xml is written.
       Dim sPath As String = projPath.GetValue("Path")
+      projPath.Close()
             ' The registry must be written before the XML is built, because the c* elements below
             ' read their values back from the Custom key, not from the text boxes.
             Dim cPaths As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
             cPaths.SetValue("QualityManual", TextBox1.Text)
             cPaths.SetValue("QualityPolicy", TextBox2.Text)
             cPaths.SetValue("QualityOrganisation", TextBox3.Text)
+            cPaths.Close()
 
 
             'Add to registry/properties file.
@@ -215,6 +223,7 @@ Public Class frm_settings
 
             QGuide = doc.CreateElement("QGuide")
             QGuide.InnerText = Details.GetValue("QGuide").ToString()
+            Details.Close()
 
             ''''''''''''''''''''''''''''''
             ' Paths (Default)
@@ -239,6 +248,7 @@ Public Class frm_settings
 
             dQualityReports = doc.CreateElement("dQualityReports")
             dQualityReports.InnerText = RDetails.GetValue("QualityReports").ToString()
+            RDetails.Close()
 
             ''''''''''''''''''''''''''''''
             ' Paths (Custom)
@@ -263,6 +273,7 @@ Public Class frm_settings
 
             cQualityReports = doc.CreateElement("cQualityReports")
             cQualityReports.InnerText = CDetails.GetValue("QualityReports").ToString()
+            CDetails.Close()
 
             xPrj.AppendChild(CompanyName)
             xPrj.AppendChild(Author)
