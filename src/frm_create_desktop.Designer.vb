@@ -111,7 +111,6 @@ Partial Class frm_create_desktop
         '
         'CreateButton
         '
-        Me.CreateButton.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.CreateButton.Location = New System.Drawing.Point(171, 238)
         Me.CreateButton.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.CreateButton.Name = "CreateButton"

@@ -22,10 +22,10 @@ Public Class frm_create_desktop
         Author = CreatedBy.Text
         If DesktopPath = "" Then
             MsgBox("Please choose where to save the desktop.", MsgBoxStyle.Exclamation, "OPTi-Q" & Chr(153) & " Information")
-            Me.DialogResult = Windows.Forms.DialogResult.None
             Exit Sub
         End If
         CreateRegistryEntries()
+        Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
     Public Sub SaveLocationButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveLocationButton.Click
 
