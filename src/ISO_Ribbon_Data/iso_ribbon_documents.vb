@@ -300,7 +300,7 @@ Class iso_ribbon_documents
     Sub IMqualityPolicy_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityPolicy.UpdateState
         Try
             ' Enabled only while a desktop path is registered, and never checked.
-            pEnabled = CStr(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Opti-Q\Desktop", "Path", "")) <> ""
+            pEnabled = Commons.f_ReadStringOption("Path", "", "Software\Opti-Q\Desktop") <> ""
             pChecked = False
         Catch ex As Exception
             HandleError(ex)
@@ -595,7 +595,7 @@ Class iso_ribbon_documents
             doc = m_app.ActiveDocument
             aTopic = doc.Selection.PrimaryTopic
             sTopic = aTopic.Hyperlink.Address
-            DesktopPath = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Opti-Q\Desktop", "Path", "")
+            DesktopPath = Commons.f_ReadStringOption("Path", "", "Software\Opti-Q\Desktop")
             If Not IsInsideFolder(DesktopPath, DesktopPath & sTopic) Then
                 MsgBox("The linked file is not inside the OPTi-Q" & Chr(153) & " desktop folder", MsgBoxStyle.Exclamation, "OPTi-Q" & Chr(153) & " Information")
                 Exit Sub
@@ -784,7 +784,7 @@ Class iso_ribbon_documents
             doc = m_app.ActiveDocument
             aTopic = doc.Selection.PrimaryTopic
             sTopic = aTopic.Hyperlink.Address
-            DesktopPath = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\Opti-Q\Desktop", "Path", "")
+            DesktopPath = Commons.f_ReadStringOption("Path", "", "Software\Opti-Q\Desktop")
             If Not IsInsideFolder(DesktopPath, DesktopPath & sTopic) Then
                 MsgBox("The linked file is not inside the OPTi-Q" & Chr(153) & " desktop folder", MsgBoxStyle.Exclamation, "OPTi-Q" & Chr(153) & " Information")
                 Exit Sub
