@@ -193,6 +193,7 @@ Namespace ISO_Ribbon_Data
                 ' to exist, since Settings is enabled only when its Path value is non-empty.
                 Dim hlKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
                 DesktopPath = hlKey.GetValue("Path")
+                hlKey.Close()
 
                 Dim subKe As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
                 Dim QmanPath As String = subKe.GetValue("QualityManual")
@@ -201,6 +202,7 @@ Namespace ISO_Ribbon_Data
                 Dim QProcPath As String = subKe.GetValue("QualityProcedures")
                 Dim QWorkPath As String = subKe.GetValue("QualityWorkInstructions")
                 Dim QLibPath As String = subKe.GetValue("QualityLibrary")
+                subKe.Close()
 
                 Dim mDocument As Mindjet.MindManager.Interop.Document
                 Dim mDashTopic As Mindjet.MindManager.Interop.Topic
