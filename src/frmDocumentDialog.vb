@@ -15,7 +15,7 @@ Public Class frmDocumentDialog
         InitializeComponent()
         _folder = folder
         _add = add
-        _desktopPath = CStr(Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop").GetValue("Path"))
+        _desktopPath = Commons.f_ReadStringOption("Path", "", "Software\Opti-Q\Desktop")
         Me.Text = If(add, "Add", "Replace") & " OPTi-Q" & Chr(153) & " " & folder
         lblPrefix.Visible = add
         txtPrefix.Visible = add
@@ -51,6 +51,7 @@ Public Class frmDocumentDialog
         Else
             temp.SetValue("Source", txtSource.Text)
         End If
+        temp.Close()
         DialogResult = DialogResult.OK
     End Sub
 End Class
