@@ -14,17 +14,17 @@ Namespace ISO_Ribbon_Data
         ''' </summary>
         Private IMresource As String = System.Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) + "\Norritro Limited\OPTi-Q\Opti-Q Data\Resources"
         ''' <summary>
-        ''' Set only by the Settings click. _cOqupdateCmd3_UpdateState declares a local of the same
+        ''' Set only by the Settings click. _cOqSettingsCmd_UpdateState declares a local of the same
         ''' name, which hides this field.
         ''' </summary>
         Private DesktopPath As String
-        Private WithEvents cmdOPTiQUdpdate As Mindjet.MindManager.Interop.Command
-        Private _cOqUpdateCtrl As Mindjet.MindManager.Interop.Control
-        Private WithEvents _cOqupdateCmd1 As Mindjet.MindManager.Interop.Command
-        Private WithEvents _cOqupdateCmd2 As Mindjet.MindManager.Interop.Command
-        Private WithEvents _cOqupdateCmd3 As Mindjet.MindManager.Interop.Command
-        Private WithEvents _cOqupdateCmd4 As Mindjet.MindManager.Interop.Command
-        Private WithEvents _cOqupdateCmd5 As Mindjet.MindManager.Interop.Command
+        Private WithEvents cmdOPTiQAbout As Mindjet.MindManager.Interop.Command
+        Private _cOqAboutCtrl As Mindjet.MindManager.Interop.Control
+        Private WithEvents _cOqUserGuideCmd As Mindjet.MindManager.Interop.Command
+        Private WithEvents _cOqQuickGuideCmd As Mindjet.MindManager.Interop.Command
+        Private WithEvents _cOqSettingsCmd As Mindjet.MindManager.Interop.Command
+        Private WithEvents _cOqMoreAddinsCmd As Mindjet.MindManager.Interop.Command
+        Private WithEvents _cOqUpdateCmd As Mindjet.MindManager.Interop.Command
 
 #End Region
 
@@ -35,46 +35,46 @@ Namespace ISO_Ribbon_Data
 
                 ' iso_ribbon_reports passes the same caption and urn, so keep the two identical in
                 ' both classes.
-                Dim imReportsRibbon As Mindjet.MindManager.Interop.ribbonTab = Ribbons.CreateRibbon(Me.m_app, "OPTi-Q" & Chr(153), "urn:ISO_Map_Ribbon")
+                Dim imRibbon As Mindjet.MindManager.Interop.RibbonTab = Ribbons.CreateRibbon(Me.m_app, "OPTi-Q" & Chr(153), "urn:ISO_Map_Ribbon")
                 ' The group caption carries the major.minor version, for example "OPTi-Q 3.2".
-                Dim iMvisioRibbonNavigationGroupTab As Mindjet.MindManager.Interop.RibbonGroup = Ribbons.CreateGroupTab(imReportsRibbon, "OPTi-Q " & MFirstInstallOrUpdate.Version(), "urn:ISO_Map_Ribbon_Tab_info")
+                Dim infoGroup As Mindjet.MindManager.Interop.RibbonGroup = Ribbons.CreateGroupTab(imRibbon, "OPTi-Q " & MFirstInstallOrUpdate.Version(), "urn:ISO_Map_Ribbon_Tab_info")
 
-                _cOqupdateCmd1 = Me.m_app.Commands.Add("ISO_MAPS.Connect", "_cOqupdateCmd1")
-                _cOqupdateCmd1.ImagePath = IMresource & "\Application Icons\BW_Help_16.png"
-                _cOqupdateCmd1.Caption = "User Guide (Web)"
+                _cOqUserGuideCmd = Me.m_app.Commands.Add("ISO_MAPS.Connect", "_cOqupdateCmd1")
+                _cOqUserGuideCmd.ImagePath = IMresource & "\Application Icons\BW_Help_16.png"
+                _cOqUserGuideCmd.Caption = "User Guide (Web)"
 
-                _cOqupdateCmd2 = Me.m_app.Commands.Add("ISO_MAPS.Connect", "_cOqupdateCmd2")
-                _cOqupdateCmd2.ImagePath = IMresource & "\Application Icons\BW_Topic2CallOut_16.png"
-                _cOqupdateCmd2.Caption = "Quick Guide Toggle"
+                _cOqQuickGuideCmd = Me.m_app.Commands.Add("ISO_MAPS.Connect", "_cOqupdateCmd2")
+                _cOqQuickGuideCmd.ImagePath = IMresource & "\Application Icons\BW_Topic2CallOut_16.png"
+                _cOqQuickGuideCmd.Caption = "Quick Guide Toggle"
 
 
-                _cOqupdateCmd3 = Me.m_app.Commands.Add("ISO_MAPS.Connect", "_cOqupdateCmd3")
-                _cOqupdateCmd3.ImagePath = IMresource & "\Application Icons\BW_Settings_16.png"
-                _cOqupdateCmd3.Caption = "Settings"
+                _cOqSettingsCmd = Me.m_app.Commands.Add("ISO_MAPS.Connect", "_cOqupdateCmd3")
+                _cOqSettingsCmd.ImagePath = IMresource & "\Application Icons\BW_Settings_16.png"
+                _cOqSettingsCmd.Caption = "Settings"
 
-                _cOqupdateCmd4 = Me.m_app.Commands.Add("ISO_MAPS.Connect", "_cOqupdateCmd4")
-                _cOqupdateCmd4.ImagePath = IMresource & "\Application Icons\BW_More_Add-ins_16.png"
-                _cOqupdateCmd4.Caption = "More great MindManagare Add-ins"
+                _cOqMoreAddinsCmd = Me.m_app.Commands.Add("ISO_MAPS.Connect", "_cOqupdateCmd4")
+                _cOqMoreAddinsCmd.ImagePath = IMresource & "\Application Icons\BW_More_Add-ins_16.png"
+                _cOqMoreAddinsCmd.Caption = "More great MindManagare Add-ins"
 
-                _cOqupdateCmd5 = Me.m_app.Commands.Add("ISO_MAPS.Connect", "_cOqupdateCmd5")
-                _cOqupdateCmd5.ImagePath = IMresource & "\Application Icons\BW_Update_16.png"
-                _cOqupdateCmd5.Caption = "Update available - Click to download"
+                _cOqUpdateCmd = Me.m_app.Commands.Add("ISO_MAPS.Connect", "_cOqupdateCmd5")
+                _cOqUpdateCmd.ImagePath = IMresource & "\Application Icons\BW_Update_16.png"
+                _cOqUpdateCmd.Caption = "Update available - Click to download"
 
-                Me.cmdOPTiQUdpdate = Me.m_app.Commands.Add("ISO_MAPS.Connect", "cmdOPTiQUdpdate")
-                Me.cmdOPTiQUdpdate.LargeImagePath = IMresource & "\Application Icons\Norritro_Logo.png"
-                Me.cmdOPTiQUdpdate.ToolTip = "Click to view/enter license key. Use dropdown menu to access User Guide, Settings, Website and Updates." & vbLf & "License, User Guide, Updates and other information"
-                Me.cmdOPTiQUdpdate.BasicCommand = True
-                Me.cmdOPTiQUdpdate.Caption = "About"
-                Me.cmdOPTiQUdpdate.AutomaticCallbackContext = False
+                Me.cmdOPTiQAbout = Me.m_app.Commands.Add("ISO_MAPS.Connect", "cmdOPTiQUdpdate")
+                Me.cmdOPTiQAbout.LargeImagePath = IMresource & "\Application Icons\Norritro_Logo.png"
+                Me.cmdOPTiQAbout.ToolTip = "Click to view/enter license key. Use dropdown menu to access User Guide, Settings, Website and Updates." & vbLf & "License, User Guide, Updates and other information"
+                Me.cmdOPTiQAbout.BasicCommand = True
+                Me.cmdOPTiQAbout.Caption = "About"
+                Me.cmdOPTiQAbout.AutomaticCallbackContext = False
                 ' The About command is the main part of the two-part button. The five commands
                 ' below are added to its dropdown.
-                Me._cOqUpdateCtrl = iMvisioRibbonNavigationGroupTab.GroupControls.AddTwoPartButton(Me.cmdOPTiQUdpdate, 0)
-                ' Add the commands to the OPTi-Q Update Control
-                _cOqUpdateCtrl.Controls.AddButton(_cOqupdateCmd1, 0)
-                _cOqUpdateCtrl.Controls.AddButton(_cOqupdateCmd2, 0)
-                _cOqUpdateCtrl.Controls.AddButton(_cOqupdateCmd3, 0)
-                _cOqUpdateCtrl.Controls.AddButton(_cOqupdateCmd4, 0)
-                _cOqUpdateCtrl.Controls.AddButton(_cOqupdateCmd5, 0)
+                Me._cOqAboutCtrl = infoGroup.GroupControls.AddTwoPartButton(Me.cmdOPTiQAbout, 0)
+                ' Add the commands to the OPTi-Q About control
+                _cOqAboutCtrl.Controls.AddButton(_cOqUserGuideCmd, 0)
+                _cOqAboutCtrl.Controls.AddButton(_cOqQuickGuideCmd, 0)
+                _cOqAboutCtrl.Controls.AddButton(_cOqSettingsCmd, 0)
+                _cOqAboutCtrl.Controls.AddButton(_cOqMoreAddinsCmd, 0)
+                _cOqAboutCtrl.Controls.AddButton(_cOqUpdateCmd, 0)
             Catch ex As Exception
                 HandleError(ex)
             End Try
@@ -87,7 +87,7 @@ Namespace ISO_Ribbon_Data
         ''' <summary>
         ''' About is shown checked while an update is flagged available, and it is always enabled.
         ''' </summary>
-        Public Sub cmdOPTiQUdpdate_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles cmdOPTiQUdpdate.UpdateState
+        Public Sub cmdOPTiQAbout_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles cmdOPTiQAbout.UpdateState
             Try
                 If My.Settings.settUpdateAvailable Then
                     pChecked = True
@@ -100,11 +100,11 @@ Namespace ISO_Ribbon_Data
             End Try
         End Sub
 
-        Public Sub cmdOPTiQUdpdate_Click() Handles cmdOPTiQUdpdate.Click
+        Public Sub cmdOPTiQAbout_Click() Handles cmdOPTiQAbout.Click
             Commons.p_ModalSplash(True, False)
         End Sub
 
-        Public Sub _cOqupdateCmd1_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqupdateCmd1.UpdateState
+        Public Sub _cOqUserGuideCmd_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqUserGuideCmd.UpdateState
             Try
                 pChecked = False
                 pEnabled = True
@@ -113,11 +113,11 @@ Namespace ISO_Ribbon_Data
             End Try
         End Sub
 
-        Public Sub _cOqupdateCmd1_Click() Handles _cOqupdateCmd1.Click
+        Public Sub _cOqUserGuideCmd_Click() Handles _cOqUserGuideCmd.Click
             System.Diagnostics.Process.Start("http://support.vendor.example/help-guides/opti-q/")
         End Sub
 
-        Public Sub _cOqupdateCmd2_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqupdateCmd2.UpdateState
+        Public Sub _cOqQuickGuideCmd_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqQuickGuideCmd.UpdateState
             Try
                 ' Count is used as a Boolean, so any open document enables the button. With no
                 ' document only pChecked is cleared, and pEnabled keeps the value passed in.
@@ -131,14 +131,14 @@ Namespace ISO_Ribbon_Data
             End Try
         End Sub
 
-        Public Sub _cOqupdateCmd2_Click() Handles _cOqupdateCmd2.Click
+        Public Sub _cOqQuickGuideCmd_Click() Handles _cOqQuickGuideCmd.Click
             ' The toggle state lives in HKCU\Software\Opti-Q\Desktop as "1" (guide shown) or "0"
             ' (hidden). If the value is missing, GetValue returns Nothing, neither branch runs and
             ' nothing changes.
             Dim DesktopDocument As Mindjet.MindManager.Interop.Document = Me.m_app.ActiveDocument
             Dim DesktopTopic As Mindjet.MindManager.Interop.Topic
-            Dim subKequide As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
-            Dim Visible As String = subKequide.GetValue("QGuide")
+            Dim guideKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
+            Dim Visible As String = guideKey.GetValue("QGuide")
 
             ' Visible was read once before this point, so only one of the two branches can run per
             ' click. The value is written back under the same name, "QGuide", that it is read from.
@@ -150,7 +150,7 @@ Namespace ISO_Ribbon_Data
                         DesktopTopic.Filtered = True
                     End If
                 Next
-                subKequide.SetValue("QGuide", "0")
+                guideKey.SetValue("QGuide", "0")
             End If
             If Visible = "0" Then
                 For Each DesktopTopic In DesktopDocument.Range(Mindjet.MindManager.Interop.MmRange.mmRangeAllTopics, True)
@@ -158,20 +158,20 @@ Namespace ISO_Ribbon_Data
                         DesktopTopic.Filtered = False
                     End If
                 Next
-                subKequide.SetValue("QGuide", "1")
+                guideKey.SetValue("QGuide", "1")
             End If
-            subKequide.Close()
+            guideKey.Close()
         End Sub
 
         ''' <summary>
         ''' Settings is enabled only when the Desktop Path value is set. A missing value is Nothing,
         ''' which compares equal to "" in VB.
         ''' </summary>
-        Public Sub _cOqupdateCmd3_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqupdateCmd3.UpdateState
+        Public Sub _cOqSettingsCmd_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqSettingsCmd.UpdateState
             Try
-                Dim subKeUpdate As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
-                Dim DesktopPath As String = subKeUpdate.GetValue("Path")
-                subKeUpdate.Close()
+                Dim desktopKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
+                Dim DesktopPath As String = desktopKey.GetValue("Path")
+                desktopKey.Close()
                 If DesktopPath <> "" Then
                     pEnabled = True
                 Else
@@ -186,7 +186,7 @@ Namespace ISO_Ribbon_Data
         ''' On OK, opens "OQ Desktop Dashboard.mmap" in the Desktop Path folder and relinks the
         ''' three topics whose text matches exactly, then saves and closes the map.
         ''' </summary>
-        Public Sub _cOqupdateCmd3_Click() Handles _cOqupdateCmd3.Click
+        Public Sub _cOqSettingsCmd_Click() Handles _cOqSettingsCmd.Click
             Dim frmSettings As New frm_settings
             If frmSettings.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                 ' OpenSubKey returns Nothing when the key is absent. The Desktop key is expected
@@ -195,14 +195,11 @@ Namespace ISO_Ribbon_Data
                 DesktopPath = hlKey.GetValue("Path")
                 hlKey.Close()
 
-                Dim subKe As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
-                Dim QmanPath As String = subKe.GetValue("QualityManual")
-                Dim QorgPath As String = subKe.GetValue("QualityOrganisation")
-                Dim QPolicyPath As String = subKe.GetValue("QualityPolicy")
-                Dim QProcPath As String = subKe.GetValue("QualityProcedures")
-                Dim QWorkPath As String = subKe.GetValue("QualityWorkInstructions")
-                Dim QLibPath As String = subKe.GetValue("QualityLibrary")
-                subKe.Close()
+                Dim customKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
+                Dim QmanPath As String = customKey.GetValue("QualityManual")
+                Dim QorgPath As String = customKey.GetValue("QualityOrganisation")
+                Dim QPolicyPath As String = customKey.GetValue("QualityPolicy")
+                customKey.Close()
 
                 Dim mDocument As Mindjet.MindManager.Interop.Document
                 Dim mDashTopic As Mindjet.MindManager.Interop.Topic
@@ -232,7 +229,7 @@ Namespace ISO_Ribbon_Data
             frmSettings.Dispose()
         End Sub
 
-        Public Sub _cOqupdateCmd4_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqupdateCmd4.UpdateState
+        Public Sub _cOqMoreAddinsCmd_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqMoreAddinsCmd.UpdateState
             Try
                 pChecked = False
                 pEnabled = True
@@ -241,7 +238,7 @@ Namespace ISO_Ribbon_Data
             End Try
         End Sub
 
-        Public Sub _cOqupdateCmd4_Click() Handles _cOqupdateCmd4.Click
+        Public Sub _cOqMoreAddinsCmd_Click() Handles _cOqMoreAddinsCmd.Click
             Try
                 System.Diagnostics.Process.Start("http://www.vendor.example")
             Catch ex As Exception
@@ -249,19 +246,19 @@ Namespace ISO_Ribbon_Data
             End Try
         End Sub
 
-        Public Sub _cOqupdateCmd5_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqupdateCmd5.UpdateState
+        Public Sub _cOqUpdateCmd_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles _cOqUpdateCmd.UpdateState
             ' The caption is rewritten on every refresh while an update is flagged. Once hidden,
             ' this command is never made visible again by this class.
             If My.Settings.settUpdateAvailable Then
-                _cOqupdateCmd5.Caption = "Update available - click to download"
+                _cOqUpdateCmd.Caption = "Update available - click to download"
                 pChecked = True
             Else
-                _cOqupdateCmd5.VisibleInRibbon = False
+                _cOqUpdateCmd.VisibleInRibbon = False
             End If
             pEnabled = True
         End Sub
 
-        Public Sub _cOqupdateCmd5_Click() Handles _cOqupdateCmd5.Click
+        Public Sub _cOqUpdateCmd_Click() Handles _cOqUpdateCmd.Click
             Try
                 System.Diagnostics.Process.Start("http://www.vendor.example/downloads/")
             Catch ex As Exception
@@ -279,15 +276,15 @@ Namespace ISO_Ribbon_Data
         ''' </summary>
         Public Sub Dispose() Implements IDisposable.Dispose
 
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me.cmdOPTiQUdpdate)
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me.cmdOPTiQAbout)
 
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqUpdateCtrl)
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqAboutCtrl)
 
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqupdateCmd1)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqupdateCmd2)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqupdateCmd3)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqupdateCmd4)
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqupdateCmd5)
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqUserGuideCmd)
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqQuickGuideCmd)
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqSettingsCmd)
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqMoreAddinsCmd)
+            System.Runtime.InteropServices.Marshal.ReleaseComObject(Me._cOqUpdateCmd)
 
             System.Runtime.InteropServices.Marshal.ReleaseComObject(Me.m_app)
         End Sub

@@ -22,8 +22,8 @@ Namespace ISO_Ribbon_Data
 
                 ' Same caption and urn as iso_ribbon_help, so keep the two identical. The group
                 ' urn here differs from the info group's.
-                Dim imReportsRibbon As Mindjet.MindManager.Interop.ribbonTab = Ribbons.CreateRibbon(Me.m_app, "OPTi-Q" & Chr(153), "urn:ISO_Map_Ribbon")
-                Dim iMvisioRibbonNavigationGroupTab As Mindjet.MindManager.Interop.RibbonGroup = Ribbons.CreateGroupTab(imReportsRibbon, "Reports", "urn:ISO_Map_Ribbon_Tab_Reports")
+                Dim imRibbon As Mindjet.MindManager.Interop.RibbonTab = Ribbons.CreateRibbon(Me.m_app, "OPTi-Q" & Chr(153), "urn:ISO_Map_Ribbon")
+                Dim reportsGroup As Mindjet.MindManager.Interop.RibbonGroup = Ribbons.CreateGroupTab(imRibbon, "Reports", "urn:ISO_Map_Ribbon_Tab_Reports")
 
                 ' Command names here are "CreateReport", "OpenReport" and "DeleteReport", not the
                 ' field names as in iso_ribbon_help.
@@ -32,7 +32,7 @@ Namespace ISO_Ribbon_Data
                 Me.createIMreports.BasicCommand = True
                 Me.createIMreports.ToolTip = "Creates a new OPTi-Q" & Chr(153) & " report" & vbLf & "Create Report"
                 Me.createIMreports.Caption = "Create"
-                iMvisioRibbonNavigationGroupTab.GroupControls.AddButton(Me.createIMreports, 0)
+                reportsGroup.GroupControls.AddButton(Me.createIMreports, 0)
 
 
                 Me.openIMreports = Me.m_app.Commands.Add("ISO_MAPS.Connect", "OpenReport")
@@ -40,7 +40,7 @@ Namespace ISO_Ribbon_Data
                 Me.openIMreports.BasicCommand = True
                 Me.openIMreports.ToolTip = "Opens a current Opti-Q desktop" & vbLf & "Open an existing report"
                 Me.openIMreports.Caption = "Open"
-                iMvisioRibbonNavigationGroupTab.GroupControls.AddButton(Me.openIMreports, 0)
+                reportsGroup.GroupControls.AddButton(Me.openIMreports, 0)
 
 
                 Me.deleteIMreports = Me.m_app.Commands.Add("ISO_MAPS.Connect", "DeleteReport")
@@ -48,7 +48,7 @@ Namespace ISO_Ribbon_Data
                 Me.deleteIMreports.BasicCommand = True
                 Me.deleteIMreports.ToolTip = "deletes an Opti-Q desktop" & vbLf & "Delete an existing report"
                 Me.deleteIMreports.Caption = "Delete"
-                iMvisioRibbonNavigationGroupTab.GroupControls.AddButton(Me.deleteIMreports, 0)
+                reportsGroup.GroupControls.AddButton(Me.deleteIMreports, 0)
 
 
             Catch ex As Exception
