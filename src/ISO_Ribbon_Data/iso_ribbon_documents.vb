@@ -11,7 +11,7 @@ Class iso_ribbon_documents
     ''' </summary>
     Dim IMresource As String = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) & "\Example Systems\OPTi-Q\Opti-Q Data\Resources"
     Dim DesktopPath As String
-    Dim DesktopPathx As String
+    Dim CustomPath As String
     Dim cDoc As Document
     Dim aTopic As Topic
 
@@ -42,13 +42,13 @@ Class iso_ribbon_documents
 
     Private WithEvents IMqualityWorkInstructionsAdd As Mindjet.MindManager.Interop.Command
 
-    Private WithEvents IMqualityWorkInstructionsRemove As Mindjet.MindManager.Interop.Command
+    Private WithEvents IMqualityWorkInstructionsUpdate As Mindjet.MindManager.Interop.Command
 
     Private WithEvents IMqualityWorkInstructionsDelete As Mindjet.MindManager.Interop.Command
 
     Private WithEvents IMqualityReportsAdd As Mindjet.MindManager.Interop.Command
 
-    Private WithEvents IMqualityReportsRemove As Mindjet.MindManager.Interop.Command
+    Private WithEvents IMqualityReportsArchive As Mindjet.MindManager.Interop.Command
 
     Private WithEvents IMqualityReportsDelete As Mindjet.MindManager.Interop.Command
 
@@ -62,7 +62,7 @@ Class iso_ribbon_documents
         Try
 
             'Create a custom ribbon
-            Dim ribbon As Mindjet.MindManager.Interop.ribbonTab = Ribbons.CreateRibbon(m_app, "OPTi-Q" & Chr(153), "urn:ISO_Map_Ribbon")
+            Dim ribbon As Mindjet.MindManager.Interop.RibbonTab = Ribbons.CreateRibbon(m_app, "OPTi-Q" & Chr(153), "urn:ISO_Map_Ribbon")
 
             'Create a custom group
             Dim group As Mindjet.MindManager.Interop.RibbonGroup = _
@@ -153,12 +153,12 @@ Class iso_ribbon_documents
             Me.IMqualityWorkInstructionsAdd.Caption = "Add"
             group.GroupControls.AddButton(Me.IMqualityWorkInstructionsAdd, 12)
 
-            Me.IMqualityWorkInstructionsRemove = m_app.Commands.Add("ISO_MAPS.Connect", "IMqualityWorkInstructionsRemove")
-            Me.IMqualityWorkInstructionsRemove.ImagePath = Me.IMresource & "\Application Icons\Update.png"
-            Me.IMqualityWorkInstructionsRemove.BasicCommand = True
-            Me.IMqualityWorkInstructionsRemove.ToolTip = "Remove an existing OPTi-Q" & Chr(153) & " work instruction" & vbLf & "OPTi-Q" & Chr(153) & " Work Instructions"
-            Me.IMqualityWorkInstructionsRemove.Caption = "Update"
-            group.GroupControls.AddButton(Me.IMqualityWorkInstructionsRemove, 13)
+            Me.IMqualityWorkInstructionsUpdate = m_app.Commands.Add("ISO_MAPS.Connect", "IMqualityWorkInstructionsRemove")
+            Me.IMqualityWorkInstructionsUpdate.ImagePath = Me.IMresource & "\Application Icons\Update.png"
+            Me.IMqualityWorkInstructionsUpdate.BasicCommand = True
+            Me.IMqualityWorkInstructionsUpdate.ToolTip = "Remove an existing OPTi-Q" & Chr(153) & " work instruction" & vbLf & "OPTi-Q" & Chr(153) & " Work Instructions"
+            Me.IMqualityWorkInstructionsUpdate.Caption = "Update"
+            group.GroupControls.AddButton(Me.IMqualityWorkInstructionsUpdate, 13)
 
             Me.IMqualityWorkInstructionsDelete = m_app.Commands.Add("ISO_MAPS.Connect", "IMqualityWorkInstructionsDelete")
             Me.IMqualityWorkInstructionsDelete.ImagePath = Me.IMresource & "\Application Icons\Delete.png"
@@ -183,12 +183,12 @@ Class iso_ribbon_documents
             Me.IMqualityReportsAdd.Caption = "Add"
             group.GroupControls.AddButton(Me.IMqualityReportsAdd, 17)
 
-            Me.IMqualityReportsRemove = m_app.Commands.Add("ISO_MAPS.Connect", "IMqualityReportsRemove")
-            Me.IMqualityReportsRemove.ImagePath = Me.IMresource & "\Application Icons\Archive.png"
-            Me.IMqualityReportsRemove.BasicCommand = True
-            Me.IMqualityReportsRemove.ToolTip = "Archive an existing OPTi-Q" & Chr(153) & " Report" & vbLf & "OPTi-Q" & Chr(153) & " Reports"
-            Me.IMqualityReportsRemove.Caption = "Archive"
-            group.GroupControls.AddButton(Me.IMqualityReportsRemove, 18)
+            Me.IMqualityReportsArchive = m_app.Commands.Add("ISO_MAPS.Connect", "IMqualityReportsRemove")
+            Me.IMqualityReportsArchive.ImagePath = Me.IMresource & "\Application Icons\Archive.png"
+            Me.IMqualityReportsArchive.BasicCommand = True
+            Me.IMqualityReportsArchive.ToolTip = "Archive an existing OPTi-Q" & Chr(153) & " Report" & vbLf & "OPTi-Q" & Chr(153) & " Reports"
+            Me.IMqualityReportsArchive.Caption = "Archive"
+            group.GroupControls.AddButton(Me.IMqualityReportsArchive, 18)
 
         Catch ex As Exception
             ' If any step throws, the commands after it stay Nothing, the error is shown, and
@@ -277,18 +277,18 @@ Class iso_ribbon_documents
         ' CreateSubKey makes the key if needed, but the QualityManual value itself must exist. An
         ' empty string selects the default map.
         reg1 = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
-        DesktopPathx = reg1.GetValue("QualityManual").ToString
+        CustomPath = reg1.GetValue("QualityManual").ToString
 
         ' A non-empty custom path overrides the default map. A path containing ".mmap" anywhere
         ' (case-sensitive) is opened as a map. Anything else goes to the shell, which starts the
         ' program associated with its type.
-        If DesktopPathx <> "" Then
-            If InStr(DesktopPathx, ".mmap") Then
-                cDoc = m_app.Documents.Open(DesktopPathx)
+        If CustomPath <> "" Then
+            If InStr(CustomPath, ".mmap") Then
+                cDoc = m_app.Documents.Open(CustomPath)
                 cDoc.Activate()
                 cDoc.Zoom(Mindjet.MindManager.Interop.MmZoomOption.mmZoomOptionFitToMap)
             Else
-                Process.Start(DesktopPathx)
+                Process.Start(CustomPath)
             End If
         Else
             cDoc = m_app.Documents.Open(DesktopPath & "\OQ Manual.mmap")
@@ -313,12 +313,12 @@ Class iso_ribbon_documents
 
         Dim reg1 As Microsoft.Win32.RegistryKey
         reg1 = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
-        DesktopPathx = reg1.GetValue("QualityPolicy").ToString
+        CustomPath = reg1.GetValue("QualityPolicy").ToString
 
         ' A non-empty QualityPolicy value replaces the default .doc, and both are opened through
         ' the shell.
-        If DesktopPathx <> "" Then
-            Process.Start(DesktopPathx)
+        If CustomPath <> "" Then
+            Process.Start(CustomPath)
         Else
             Process.Start(DesktopPath & "\QMSQP.doc")
         End If
@@ -356,17 +356,17 @@ Class iso_ribbon_documents
 
         Dim reg1 As Microsoft.Win32.RegistryKey
         reg1 = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
-        DesktopPathx = reg1.GetValue("QualityOrganisation").ToString
+        CustomPath = reg1.GetValue("QualityOrganisation").ToString
 
         ' Same override rule as the manual, using the QualityOrganisation value with "OQ Org
         ' Chart.mmap" as the default.
-        If DesktopPathx <> "" Then
-            If InStr(DesktopPathx, ".mmap") Then
-                cDoc = m_app.Documents.Open(DesktopPathx)
+        If CustomPath <> "" Then
+            If InStr(CustomPath, ".mmap") Then
+                cDoc = m_app.Documents.Open(CustomPath)
                 cDoc.Activate()
                 cDoc.Zoom(Mindjet.MindManager.Interop.MmZoomOption.mmZoomOptionFitToMap)
             Else
-                Process.Start(DesktopPathx)
+                Process.Start(CustomPath)
             End If
         Else
             cDoc = m_app.Documents.Open(DesktopPath & "\OQ Org Chart.mmap")
@@ -441,23 +441,23 @@ Class iso_ribbon_documents
             Try
                 Dim DocTitle As String
                 Dim DocTarget As String
-                Dim DocMab As String
-                Dim regTime As Microsoft.Win32.RegistryKey
+                Dim DocPrefix As String
+                Dim regTemp As Microsoft.Win32.RegistryKey
                 ' The dialog's result is read from the Temp registry key, not from the form.
                 ' Targetx, Prefix and DocTitle must all be present once ShowDialog returns OK. A
                 ' missing key or value makes this throw, the Catch shows the message, and no topic
                 ' is added.
-                regTime = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
-                DocTarget = regTime.GetValue("Targetx").ToString
-                DocMab = regTime.GetValue("Prefix").ToString
-                DocTitle = regTime.GetValue("DocTitle").ToString
+                regTemp = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
+                DocTarget = regTemp.GetValue("Targetx").ToString
+                DocPrefix = regTemp.GetValue("Prefix").ToString
+                DocTitle = regTemp.GetValue("DocTitle").ToString
                 doc = m_app.ActiveDocument
                 aTopic = doc.Selection.PrimaryTopic
                 ' AddSubTopic returns the new child and aTopic is reassigned to it, so the
                 ' hyperlink and shape below go on the new topic and not on the selected parent.
                 ' Its text is "<Prefix>-<DocTitle>": "QP01" and "Purchasing" give
                 ' "QP01-Purchasing". That text later names the replacement and archive files.
-                aTopic = aTopic.AddSubTopic(DocMab & "-" & DocTitle)
+                aTopic = aTopic.AddSubTopic(DocPrefix & "-" & DocTitle)
                 aTopic.CreateHyperlink(DocTarget)
                 aTopic.Shape.SetTypes(Mindjet.MindManager.Interop.MmStandardTopicShape.mmStandardTopicShapeNone, Mindjet.MindManager.Interop.MmFloatingTopicShape.mmFloatingTopicShapeNone, Mindjet.MindManager.Interop.MmCalloutTopicShape.mmCalloutTopicShapeNone)
             Catch ex As Exception
@@ -499,9 +499,9 @@ Class iso_ribbon_documents
         If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
             Dim doc As Mindjet.MindManager.Interop.Document
             Dim aTopic As Mindjet.MindManager.Interop.Topic
-            Dim regTime As Microsoft.Win32.RegistryKey
-            regTime = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
-            Dim DocSource As String = regTime.GetValue("Source")
+            Dim regTemp As Microsoft.Win32.RegistryKey
+            regTemp = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
+            Dim DocSource As String = regTemp.GetValue("Source")
 
             Dim reg As Microsoft.Win32.RegistryKey
             reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
@@ -519,7 +519,7 @@ Class iso_ribbon_documents
 
             Dim Archive As String
 
-            Dim start As VariantType
+            Dim start As Integer
             ' InStrRev gives the 1-based position of the last "." and Right keeps what follows it.
             ' Example: "C:\new\SOP.docx" has 15 characters with the "." at 11, so Right takes 4
             ' and gives "docx". The replacement keeps the source's extension, which can differ
@@ -539,7 +539,7 @@ Class iso_ribbon_documents
                 Exit Sub
             End If
             Archive = DesktopPath & "\OQ Archives\Procedures\"
-            Dim start1 As VariantType
+            Dim start1 As Integer
             ' The text after the last "." of the linked file becomes the archive extension. If the
             ' path has no "." at all, DocType1 stays empty and the archive name ends in a bare
             ' ".".
@@ -668,24 +668,24 @@ Class iso_ribbon_documents
             Dim aTopic As Mindjet.MindManager.Interop.Topic = Nothing
             Dim DocTitle As String
             Dim DocTarget As String
-            Dim DocMab As String
-            Dim regTime As Microsoft.Win32.RegistryKey
-            regTime = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
+            Dim DocPrefix As String
+            Dim regTemp As Microsoft.Win32.RegistryKey
+            regTemp = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
             ' Same hand-over as the procedure Add but without a Try. A missing value or a failing
             ' COM call propagates out of this handler.
-            DocTarget = regTime.GetValue("Targetx").ToString
-            DocMab = regTime.GetValue("Prefix").ToString
-            DocTitle = regTime.GetValue("DocTitle").ToString
+            DocTarget = regTemp.GetValue("Targetx").ToString
+            DocPrefix = regTemp.GetValue("Prefix").ToString
+            DocTitle = regTemp.GetValue("DocTitle").ToString
 
             doc = m_app.ActiveDocument
             aTopic = doc.Selection.PrimaryTopic
-            aTopic = aTopic.AddSubTopic(DocMab & "-" & DocTitle)
+            aTopic = aTopic.AddSubTopic(DocPrefix & "-" & DocTitle)
             aTopic.CreateHyperlink(DocTarget)
             aTopic.Shape.SetTypes(Mindjet.MindManager.Interop.MmStandardTopicShape.mmStandardTopicShapeNone, Mindjet.MindManager.Interop.MmFloatingTopicShape.mmFloatingTopicShapeNone, Mindjet.MindManager.Interop.MmCalloutTopicShape.mmCalloutTopicShapeNone)
         End If
         frm.Dispose()
     End Sub
-    Sub IMqualityWorkInstructionsRemove_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityWorkInstructionsRemove.UpdateState
+    Sub IMqualityWorkInstructionsUpdate_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityWorkInstructionsUpdate.UpdateState
         Try
             If m_app.Documents().Count = 0 Then
                 pEnabled = False
@@ -707,15 +707,15 @@ Class iso_ribbon_documents
     ''' Same replacement as the procedure Update, using the "OQ Archives\Work Instructions" and "OQ
     ''' Work Instructions" folders.
     ''' </summary>
-    Sub IMqualityWorkInstructionsRemove_Click() Handles IMqualityWorkInstructionsRemove.Click
+    Sub IMqualityWorkInstructionsUpdate_Click() Handles IMqualityWorkInstructionsUpdate.Click
         Dim frm As frmSelectWorkInstruction = New frmSelectWorkInstruction
         If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
             Dim doc As Mindjet.MindManager.Interop.Document
             Dim aTopic As Mindjet.MindManager.Interop.Topic
 
-            Dim regTime As Microsoft.Win32.RegistryKey
-            regTime = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
-            Dim DocSource As String = regTime.GetValue("Source")
+            Dim regTemp As Microsoft.Win32.RegistryKey
+            regTemp = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
+            Dim DocSource As String = regTemp.GetValue("Source")
 
             Dim reg As Microsoft.Win32.RegistryKey
             reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
@@ -730,7 +730,7 @@ Class iso_ribbon_documents
 
             Dim Archive As String
 
-            Dim start As VariantType
+            Dim start As Integer
             start = InStrRev(DocSource, ".", , vbBinaryCompare)
             If start > 0 Then
                 DocType = Microsoft.VisualBasic.Right(DocSource, Len(DocSource) - start)
@@ -743,7 +743,7 @@ Class iso_ribbon_documents
                 Exit Sub
             End If
             Archive = DesktopPath & "\OQ Archives\Work Instructions\"
-            Dim start1 As VariantType
+            Dim start1 As Integer
             start1 = InStrRev(DocTarget, ".", , vbBinaryCompare)
             If start1 > 0 Then
                 DocType1 = Microsoft.VisualBasic.Right(DocTarget, Len(DocTarget) - start1)
@@ -831,7 +831,7 @@ Class iso_ribbon_documents
         cDoc.Zoom(Mindjet.MindManager.Interop.MmZoomOption.mmZoomOptionFitToMap)
         cDoc.ZoomFactor = 1.5
     End Sub
-    Sub IMQualityReportsAdd_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityReportsAdd.UpdateState
+    Sub IMqualityReportsAdd_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityReportsAdd.UpdateState
         Try
             If m_app.Documents().Count = 0 Then
                 pEnabled = False
@@ -850,29 +850,29 @@ Class iso_ribbon_documents
             HandleError(ex)
         End Try
     End Sub
-    Sub IMQualityReportsAdd_Click() Handles IMqualityReportsAdd.Click
+    Sub IMqualityReportsAdd_Click() Handles IMqualityReportsAdd.Click
         Dim frm As frmAddReport = New frmAddReport
         If frm.ShowDialog = Windows.Forms.DialogResult.OK Then
             Dim doc As Mindjet.MindManager.Interop.Document = Nothing
             Dim aTopic As Mindjet.MindManager.Interop.Topic = Nothing
             Dim DocTitle As String
             Dim DocTarget As String
-            Dim DocMab As String
-            Dim regTime As Microsoft.Win32.RegistryKey
-            regTime = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
-            DocTarget = regTime.GetValue("Targetx").ToString
-            DocMab = regTime.GetValue("Prefix").ToString
-            DocTitle = regTime.GetValue("DocTitle").ToString
+            Dim DocPrefix As String
+            Dim regTemp As Microsoft.Win32.RegistryKey
+            regTemp = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
+            DocTarget = regTemp.GetValue("Targetx").ToString
+            DocPrefix = regTemp.GetValue("Prefix").ToString
+            DocTitle = regTemp.GetValue("DocTitle").ToString
 
             doc = m_app.ActiveDocument
             aTopic = doc.Selection.PrimaryTopic
-            aTopic = aTopic.AddSubTopic(DocMab & "-" & DocTitle)
+            aTopic = aTopic.AddSubTopic(DocPrefix & "-" & DocTitle)
             aTopic.CreateHyperlink(DocTarget)
             aTopic.Shape.SetTypes(Mindjet.MindManager.Interop.MmStandardTopicShape.mmStandardTopicShapeNone, Mindjet.MindManager.Interop.MmFloatingTopicShape.mmFloatingTopicShapeNone, Mindjet.MindManager.Interop.MmCalloutTopicShape.mmCalloutTopicShapeNone)
         End If
         frm.Dispose()
     End Sub
-    Sub IMQualityReportsRemove_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityReportsRemove.UpdateState
+    Sub IMqualityReportsArchive_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityReportsArchive.UpdateState
         Try
             If m_app.Documents().Count = 0 Then
                 pEnabled = False
@@ -896,13 +896,9 @@ Class iso_ribbon_documents
     ''' deleted, then the link and topic are removed. The same-day collision rule of the procedure
     ''' Update applies.
     ''' </summary>
-    Sub IMQualityReportsRemove_Click() Handles IMqualityReportsRemove.Click
+    Sub IMqualityReportsArchive_Click() Handles IMqualityReportsArchive.Click
         Dim doc As Mindjet.MindManager.Interop.Document
         Dim aTopic As Mindjet.MindManager.Interop.Topic
-        Dim regTime As Microsoft.Win32.RegistryKey
-        regTime = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Application\Paths\Temp")
-        Dim DocSource As String = regTime?.GetValue("Source")
-
         Dim reg As Microsoft.Win32.RegistryKey
         reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
         DesktopPath = reg.GetValue("Path")
@@ -922,7 +918,7 @@ Class iso_ribbon_documents
             Exit Sub
         End If
         Archive = DesktopPath & "\OQ Archives\Reports\"
-        Dim start1 As VariantType
+        Dim start1 As Integer
         start1 = InStrRev(DocTarget, ".", , vbBinaryCompare)
         If start1 > 0 Then
             DocType1 = Microsoft.VisualBasic.Right(DocTarget, Len(DocTarget) - start1)
@@ -938,7 +934,7 @@ Class iso_ribbon_documents
 
     End Sub
 
-    Sub IMQualityReportsDelete_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityReportsDelete.UpdateState
+    Sub IMqualityReportsDelete_UpdateState(ByRef pEnabled As Boolean, ByRef pChecked As Boolean) Handles IMqualityReportsDelete.UpdateState
         Try
             If m_app.Documents().Count = 0 Then
                 pEnabled = False
@@ -956,12 +952,12 @@ Class iso_ribbon_documents
             HandleError(ex)
         End Try
     End Sub
-    Sub IMQualityReportsDelete_Click() Handles IMqualityReportsDelete.Click
+    Sub IMqualityReportsDelete_Click() Handles IMqualityReportsDelete.Click
         If MsgBox("Delete selected Report?", MsgBoxStyle.YesNoCancel, "OPTi-Q" & Chr(153) & " Confirmation") = MsgBoxResult.Yes Then
-            Dim regTime As Microsoft.Win32.RegistryKey
-            regTime = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
+            Dim reg As Microsoft.Win32.RegistryKey
+            reg = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
             ' Path is read again here, before the folder check and the delete.
-            DesktopPath = regTime.GetValue("Path")
+            DesktopPath = reg.GetValue("Path")
             Dim doc As Document
             Dim aTopic As Topic
             Dim sTopic As String
@@ -992,11 +988,11 @@ Class iso_ribbon_documents
         Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityProceduresUpdate)
         Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityProceduresDelete)
         Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityWorkInstructionsAdd)
-        Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityWorkInstructionsRemove)
+        Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityWorkInstructionsUpdate)
         Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityWorkInstructionsDelete)
         Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityWorkInstructions)
         Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityReportsAdd)
-        Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityReportsRemove)
+        Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityReportsArchive)
         Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityReportsDelete)
         Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMqualityWorkInstructions)
         Runtime.InteropServices.Marshal.ReleaseComObject(Me.IMDesktop)
