@@ -15,7 +15,7 @@ Namespace ISO_Ribbon_Data
 		Private CompName As String
 		Private CreationDate As String
 		Private DesktopPath As String
-		Private cTopic As Topic, cDoc As Document, cBound As Boundary
+		Private cTopic As Topic, cDoc As Document
 		'Desktop Commands
 		Private WithEvents createIMdesktop As Command
 		Private WithEvents openIMdesktop As Command
@@ -26,7 +26,7 @@ Namespace ISO_Ribbon_Data
 			Try
 				m_app = app
 				'CREATE RIBBON
-				Dim iso_ribbon As ribbonTab = Ribbons.CreateRibbon(m_app, "OPTi-Q" & Chr(153), "urn:ISO_Map_Ribbon")
+				Dim iso_ribbon As RibbonTab = Ribbons.CreateRibbon(m_app, "OPTi-Q" & Chr(153), "urn:ISO_Map_Ribbon")
 				' Each button is added at position 0 of the Desktop group.
 				Dim desktop_grp As RibbonGroup = Ribbons.CreateGroupTab(iso_ribbon, "Desktop", "urn:ISO_Map_Ribbon_Tab_Desktop")
 				'Open Desktop
@@ -76,13 +76,12 @@ Namespace ISO_Ribbon_Data
 
 		Public Sub createIMdesktop_Click() Handles createIMdesktop.Click
 			Dim desktop As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
-			Dim currentPath As String = CStr(desktop.GetValue("Path"))
 			Dim createDesk As New frm_create_desktop
 			' The workspace is built and the placeholders filled only when the create form returns
 			' OK; those two steps run in this order.
 			If createDesk.ShowDialog() = Windows.Forms.DialogResult.OK Then
 				CreateDesktop()
-				coRep()
+				ReplaceCompanyPlaceholder()
 			End If
 		End Sub
 
@@ -168,7 +167,6 @@ Namespace ISO_Ribbon_Data
 			wMap.CentralTopic.TextLabels.AddTextLabel("Created: " & CreationDate)
 			wMap.CentralTopic.Title.ReadOnly = True
 
-			cTopic = wMap.Selection.PrimaryTopic
 			' Topics are matched by exact text. A dashboard topic with any other text gets no
 			' link, and each matching topic opens, edits, saves and closes its own map.
 			For Each cTopic In wMap.Range(MmRange.mmRangeAllTopics)
@@ -250,8 +248,8 @@ Namespace ISO_Ribbon_Data
 			wMap.Close()
 			'Create QMS-Properties.xml
 			Dim xmlDoc As New XmlDocument
-			Dim XDclre As XmlDeclaration = xmlDoc.CreateXmlDeclaration("1.0", "UTF-8", "yes")
-			xmlDoc.AppendChild(XDclre)
+			Dim declaration As XmlDeclaration = xmlDoc.CreateXmlDeclaration("1.0", "UTF-8", "yes")
+			xmlDoc.AppendChild(declaration)
 			Dim root As XmlElement = xmlDoc.CreateElement("OPTI-Project")
 
 
@@ -337,9 +335,9 @@ Namespace ISO_Ribbon_Data
 
 			xmlDoc.AppendChild(root)
 			' The writer encodes in UTF-8 to agree with the declaration above.
-			Dim XW As New XmlTextWriter(DesktopPath & "\QMS-Properties.xml", System.Text.Encoding.UTF8)
-			xmlDoc.WriteTo(XW)
-			XW.Close()
+			Dim writer As New XmlTextWriter(DesktopPath & "\QMS-Properties.xml", System.Text.Encoding.UTF8)
+			xmlDoc.WriteTo(writer)
+			writer.Close()
 
 			frmStat.Label2.Text = "Generation of Opti-Q QMS successful"
 
@@ -359,13 +357,12 @@ Namespace ISO_Ribbon_Data
 		''' Replaces the %Company% placeholder in topic notes of OQ Manual.mmap with the company
 		''' name. It uses the DesktopPath field, so it must run after CreateDesktop has set it.
 		''' </summary>
-		Public Sub coRep()
+		Public Sub ReplaceCompanyPlaceholder()
 			Dim desktop As RegistryKey
 			desktop = Registry.CurrentUser.OpenSubKey("Software\Opti-Q\Desktop")
 			CompName = CStr(desktop.GetValue("Company"))
 			Dim doc As Document
 			doc = m_app.Documents.Open(DesktopPath & "\OQ Manual.mmap", , False)
-			cTopic = doc.Selection.PrimaryTopic
 			For Each cTopic In doc.Range(MmRange.mmRangeAllTopics)
 				Dim str As String = cTopic.Notes.TextRTF
 				' The match is case-sensitive, so a placeholder written as %company% is left
@@ -421,7 +418,7 @@ Namespace ISO_Ribbon_Data
 				Dim node As XmlNode
 				Dim Company As String
 				Dim Author As String
-				Dim daTEString As String
+				Dim dateString As String
 				Dim savedPath As String
 				Dim QGuide As String
 				Dim dQualityManualPath As String
@@ -440,7 +437,7 @@ Namespace ISO_Ribbon_Data
 
 					Company = node.ChildNodes.Item(0).InnerText
 					Author = node.ChildNodes.Item(1).InnerText
-					daTEString = node.ChildNodes.Item(2).InnerText
+					dateString = node.ChildNodes.Item(2).InnerText
 					' Children are read by position, so indexes 0 to 16 must match the AppendChild
 					' order used when CreateDesktop writes QMS-Properties.xml: five desktop
 					' values, then six Default paths, then six Custom paths.
@@ -465,7 +462,7 @@ Namespace ISO_Ribbon_Data
 					desktop = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Desktop")
 					desktop.SetValue("Company", Company)
 					desktop.SetValue("Author", Author)
-					desktop.SetValue("Date", daTEString)
+					desktop.SetValue("Date", dateString)
 					desktop.SetValue("QGuide", QGuide)
 					desktop = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Default")
 					desktop.SetValue("QualityManual", dQualityManualPath)

@@ -38,10 +38,6 @@ Namespace Mindjet.MindManager.Interop
     Public Class DocumentObject
     End Class
 
-    Public Class Boundary
-        Inherits DocumentObject
-    End Class
-
     Public Class Documents
         Inherits ItemList(Of Document)
         Private ReadOnly _app As Application
