@@ -23,8 +23,7 @@ Public Class Connect
 
     Public Shared applicationObject As Mindjet.MindManager.Interop.Application
     Dim Regkey As Microsoft.Win32.RegistryKey = Registry.CurrentUser.CreateSubKey("Software\CALRIDOR")
-    Private regkeyx As Microsoft.Win32.RegistryKey
-    Private isoMap_Ribbon As ISO_Ribbon_Data.iso_ribbon_desktop_file
+    Private isoMap_Ribbon_Desktop As ISO_Ribbon_Data.iso_ribbon_desktop_file
     Private isoMap_Ribbon_Documents As ISO_Ribbon_Data.iso_ribbon_documents
     Private isoMap_Ribbon_Help As ISO_Ribbon_Data.iso_ribbon_help
     Private flg_connected As Boolean = False
@@ -54,7 +53,7 @@ Public Class Connect
         If flg_connected Then
             applicationObject = Nothing
 
-            isoMap_Ribbon.Dispose()
+            isoMap_Ribbon_Desktop.Dispose()
             isoMap_Ribbon_Documents.Dispose()
             isoMap_Ribbon_Help.Dispose()
             GC.Collect()
@@ -77,9 +76,9 @@ Public Class Connect
         ' only drops the host reference.
         If Not OOptions.License.HasUsableLicense(17) Then Exit Sub ''Add-in not licensed
 
-        isoMap_Ribbon_Help = New ISO_Ribbon_data.iso_ribbon_help(applicationObject)
-        isoMap_Ribbon = New ISO_Ribbon_data.iso_ribbon_desktop_file(applicationObject)
-        isoMap_Ribbon_Documents = New ISO_Ribbon_data.iso_ribbon_documents(applicationObject)
+        isoMap_Ribbon_Help = New ISO_Ribbon_Data.iso_ribbon_help(applicationObject)
+        isoMap_Ribbon_Desktop = New ISO_Ribbon_Data.iso_ribbon_desktop_file(applicationObject)
+        isoMap_Ribbon_Documents = New ISO_Ribbon_Data.iso_ribbon_documents(applicationObject)
 
         ' Set last, so it is True only when all three ribbons were built.
         flg_connected = True

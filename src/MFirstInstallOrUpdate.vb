@@ -1,20 +1,20 @@
 Module MFirstInstallOrUpdate
     Public Sub CheckInstallDate()
         ' A first run stamps the install and update dates and stores the current version.
-        If CStr(My.Settings.settOQFirstInstall).Length < 1 Then
+        If My.Settings.settOQFirstInstall.Length < 1 Then
             My.Settings.settOQFirstInstall = System.DateTime.UtcNow
             My.Settings.settOQLastUpdateDate = System.DateTime.UtcNow
-            My.Settings.settOQVersion = Version.ToString
+            My.Settings.settOQVersion = Version()
             My.Settings.Save()
         ElseIf New System.Version(My.Settings.settOQVersion) < New System.Version(Version) Then
-            My.Settings.settOQVersion = Version.ToString
+            My.Settings.settOQVersion = Version()
             My.Settings.settOQLastUpdateDate = System.DateTime.UtcNow
             My.Settings.Save()
         End If
-        CheckForT4MUpdate()
+        CheckForUpdate()
     End Sub
 
-    Public Sub CheckForT4MUpdate()
+    Public Sub CheckForUpdate()
         Dim lastUpdateCheck As Date = My.Settings.settOQLastUpdateDate
         ' A never-set Date is Date.MinValue. It is reset to now, so the 14-day wait starts from
         ' this run.
@@ -23,8 +23,7 @@ Module MFirstInstallOrUpdate
             My.Settings.settOQLastUpdateDate = lastUpdateCheck
             My.Settings.Save()
         End If
-        Dim timeSinceUpdateCheck As TimeSpan = New TimeSpan
-        timeSinceUpdateCheck = DateTime.UtcNow - lastUpdateCheck
+        Dim timeSinceUpdateCheck As TimeSpan = DateTime.UtcNow - lastUpdateCheck
         ' Goes online only after more than 14 whole days and while no update is flagged. The date
         ' is not advanced here.
         If timeSinceUpdateCheck.Days > 14 AndAlso CheckUpdates() AndAlso My.Settings.settUpdateAvailable = False Then
@@ -54,8 +53,8 @@ Module MFirstInstallOrUpdate
     ''' </summary>
     Public Function CheckUpdates() As Boolean
         Dim checkVersion As String = "http://www.support.vendor.example/Add-inUpdateChecks/OPTi-Q." & Version() & ".txt"
-        Dim Urlisvalid As Boolean = MFirstInstallOrUpdate.UrlIsValid("http://www.support.vendor.example")
-        If Urlisvalid = True Then
+        Dim siteAnswers As Boolean = MFirstInstallOrUpdate.UrlIsValid("http://www.support.vendor.example")
+        If siteAnswers = True Then
             If MFirstInstallOrUpdate.UrlIsValid(checkVersion) = True Then
                 Return False
             Else
