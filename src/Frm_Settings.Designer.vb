@@ -24,36 +24,36 @@ Partial Class frm_settings
   Private Sub InitializeComponent()
     Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frm_settings))
     Me.GroupBox1 = New System.Windows.Forms.GroupBox
-    Me.Button9 = New System.Windows.Forms.Button
-    Me.Button5 = New System.Windows.Forms.Button
-    Me.Button4 = New System.Windows.Forms.Button
-    Me.Button3 = New System.Windows.Forms.Button
-    Me.Button2 = New System.Windows.Forms.Button
-    Me.Button1 = New System.Windows.Forms.Button
-    Me.TextBox3 = New System.Windows.Forms.TextBox
-    Me.TextBox2 = New System.Windows.Forms.TextBox
-    Me.TextBox1 = New System.Windows.Forms.TextBox
+    Me.CloseButton = New System.Windows.Forms.Button
+    Me.OrganisationBrowseButton = New System.Windows.Forms.Button
+    Me.PolicyBrowseButton = New System.Windows.Forms.Button
+    Me.ManualBrowseButton = New System.Windows.Forms.Button
+    Me.ResetButton = New System.Windows.Forms.Button
+    Me.UpdateButton = New System.Windows.Forms.Button
+    Me.OrganisationPath = New System.Windows.Forms.TextBox
+    Me.PolicyPath = New System.Windows.Forms.TextBox
+    Me.ManualPath = New System.Windows.Forms.TextBox
     Me.Label3 = New System.Windows.Forms.Label
     Me.Label2 = New System.Windows.Forms.Label
     Me.Label1 = New System.Windows.Forms.Label
     Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog
     Me.GroupBox2 = New System.Windows.Forms.GroupBox
-    Me.Label7 = New System.Windows.Forms.Label
+    Me.GuidanceLabel = New System.Windows.Forms.Label
     Me.GroupBox1.SuspendLayout()
     Me.GroupBox2.SuspendLayout()
     Me.SuspendLayout()
     '
     'GroupBox1
     '
-    Me.GroupBox1.Controls.Add(Me.Button9)
-    Me.GroupBox1.Controls.Add(Me.Button5)
-    Me.GroupBox1.Controls.Add(Me.Button4)
-    Me.GroupBox1.Controls.Add(Me.Button3)
-    Me.GroupBox1.Controls.Add(Me.Button2)
-    Me.GroupBox1.Controls.Add(Me.Button1)
-    Me.GroupBox1.Controls.Add(Me.TextBox3)
-    Me.GroupBox1.Controls.Add(Me.TextBox2)
-    Me.GroupBox1.Controls.Add(Me.TextBox1)
+    Me.GroupBox1.Controls.Add(Me.CloseButton)
+    Me.GroupBox1.Controls.Add(Me.OrganisationBrowseButton)
+    Me.GroupBox1.Controls.Add(Me.PolicyBrowseButton)
+    Me.GroupBox1.Controls.Add(Me.ManualBrowseButton)
+    Me.GroupBox1.Controls.Add(Me.ResetButton)
+    Me.GroupBox1.Controls.Add(Me.UpdateButton)
+    Me.GroupBox1.Controls.Add(Me.OrganisationPath)
+    Me.GroupBox1.Controls.Add(Me.PolicyPath)
+    Me.GroupBox1.Controls.Add(Me.ManualPath)
     Me.GroupBox1.Controls.Add(Me.Label3)
     Me.GroupBox1.Controls.Add(Me.Label2)
     Me.GroupBox1.Controls.Add(Me.Label1)
@@ -65,81 +65,81 @@ Partial Class frm_settings
     Me.GroupBox1.TabStop = False
     Me.GroupBox1.Text = "Current Document Locations"
     '
-    'Button9
+    'CloseButton
     '
-    Me.Button9.Location = New System.Drawing.Point(217, 113)
-    Me.Button9.Name = "Button9"
-    Me.Button9.Size = New System.Drawing.Size(110, 23)
-    Me.Button9.TabIndex = 20
-    Me.Button9.Text = "Close/Cancel"
-    Me.Button9.UseVisualStyleBackColor = True
+    Me.CloseButton.Location = New System.Drawing.Point(217, 113)
+    Me.CloseButton.Name = "CloseButton"
+    Me.CloseButton.Size = New System.Drawing.Size(110, 23)
+    Me.CloseButton.TabIndex = 20
+    Me.CloseButton.Text = "Close/Cancel"
+    Me.CloseButton.UseVisualStyleBackColor = True
     '
-    'Button5
+    'OrganisationBrowseButton
     '
-    Me.Button5.Image = CType(resources.GetObject("Button5.Image"), System.Drawing.Image)
-    Me.Button5.Location = New System.Drawing.Point(565, 84)
-    Me.Button5.Name = "Button5"
-    Me.Button5.Size = New System.Drawing.Size(32, 25)
-    Me.Button5.TabIndex = 16
-    Me.Button5.UseVisualStyleBackColor = True
+    Me.OrganisationBrowseButton.Image = CType(resources.GetObject("OrganisationBrowseButton.Image"), System.Drawing.Image)
+    Me.OrganisationBrowseButton.Location = New System.Drawing.Point(565, 84)
+    Me.OrganisationBrowseButton.Name = "OrganisationBrowseButton"
+    Me.OrganisationBrowseButton.Size = New System.Drawing.Size(32, 25)
+    Me.OrganisationBrowseButton.TabIndex = 16
+    Me.OrganisationBrowseButton.UseVisualStyleBackColor = True
     '
-    'Button4
+    'PolicyBrowseButton
     '
-    Me.Button4.Image = CType(resources.GetObject("Button4.Image"), System.Drawing.Image)
-    Me.Button4.Location = New System.Drawing.Point(565, 53)
-    Me.Button4.Name = "Button4"
-    Me.Button4.Size = New System.Drawing.Size(32, 25)
-    Me.Button4.TabIndex = 15
-    Me.Button4.UseVisualStyleBackColor = True
+    Me.PolicyBrowseButton.Image = CType(resources.GetObject("PolicyBrowseButton.Image"), System.Drawing.Image)
+    Me.PolicyBrowseButton.Location = New System.Drawing.Point(565, 53)
+    Me.PolicyBrowseButton.Name = "PolicyBrowseButton"
+    Me.PolicyBrowseButton.Size = New System.Drawing.Size(32, 25)
+    Me.PolicyBrowseButton.TabIndex = 15
+    Me.PolicyBrowseButton.UseVisualStyleBackColor = True
     '
-    'Button3
+    'ManualBrowseButton
     '
-    Me.Button3.Image = CType(resources.GetObject("Button3.Image"), System.Drawing.Image)
-    Me.Button3.Location = New System.Drawing.Point(565, 22)
-    Me.Button3.Name = "Button3"
-    Me.Button3.Size = New System.Drawing.Size(32, 25)
-    Me.Button3.TabIndex = 14
-    Me.Button3.UseVisualStyleBackColor = True
+    Me.ManualBrowseButton.Image = CType(resources.GetObject("ManualBrowseButton.Image"), System.Drawing.Image)
+    Me.ManualBrowseButton.Location = New System.Drawing.Point(565, 22)
+    Me.ManualBrowseButton.Name = "ManualBrowseButton"
+    Me.ManualBrowseButton.Size = New System.Drawing.Size(32, 25)
+    Me.ManualBrowseButton.TabIndex = 14
+    Me.ManualBrowseButton.UseVisualStyleBackColor = True
     '
-    'Button2
+    'ResetButton
     '
-    Me.Button2.Location = New System.Drawing.Point(333, 113)
-    Me.Button2.Name = "Button2"
-    Me.Button2.Size = New System.Drawing.Size(110, 23)
-    Me.Button2.TabIndex = 13
-    Me.Button2.Text = "Reset to Defaults"
-    Me.Button2.UseVisualStyleBackColor = True
+    Me.ResetButton.Location = New System.Drawing.Point(333, 113)
+    Me.ResetButton.Name = "ResetButton"
+    Me.ResetButton.Size = New System.Drawing.Size(110, 23)
+    Me.ResetButton.TabIndex = 13
+    Me.ResetButton.Text = "Reset to Defaults"
+    Me.ResetButton.UseVisualStyleBackColor = True
     '
-    'Button1
+    'UpdateButton
     '
-    Me.Button1.DialogResult = System.Windows.Forms.DialogResult.OK
-    Me.Button1.Location = New System.Drawing.Point(449, 113)
-    Me.Button1.Name = "Button1"
-    Me.Button1.Size = New System.Drawing.Size(110, 23)
-    Me.Button1.TabIndex = 12
-    Me.Button1.Text = "Update Changes"
-    Me.Button1.UseVisualStyleBackColor = True
+    Me.UpdateButton.DialogResult = System.Windows.Forms.DialogResult.OK
+    Me.UpdateButton.Location = New System.Drawing.Point(449, 113)
+    Me.UpdateButton.Name = "UpdateButton"
+    Me.UpdateButton.Size = New System.Drawing.Size(110, 23)
+    Me.UpdateButton.TabIndex = 12
+    Me.UpdateButton.Text = "Update Changes"
+    Me.UpdateButton.UseVisualStyleBackColor = True
     '
-    'TextBox3
+    'OrganisationPath
     '
-    Me.TextBox3.Location = New System.Drawing.Point(172, 87)
-    Me.TextBox3.Name = "TextBox3"
-    Me.TextBox3.Size = New System.Drawing.Size(387, 20)
-    Me.TextBox3.TabIndex = 8
+    Me.OrganisationPath.Location = New System.Drawing.Point(172, 87)
+    Me.OrganisationPath.Name = "OrganisationPath"
+    Me.OrganisationPath.Size = New System.Drawing.Size(387, 20)
+    Me.OrganisationPath.TabIndex = 8
     '
-    'TextBox2
+    'PolicyPath
     '
-    Me.TextBox2.Location = New System.Drawing.Point(172, 56)
-    Me.TextBox2.Name = "TextBox2"
-    Me.TextBox2.Size = New System.Drawing.Size(387, 20)
-    Me.TextBox2.TabIndex = 7
+    Me.PolicyPath.Location = New System.Drawing.Point(172, 56)
+    Me.PolicyPath.Name = "PolicyPath"
+    Me.PolicyPath.Size = New System.Drawing.Size(387, 20)
+    Me.PolicyPath.TabIndex = 7
     '
-    'TextBox1
+    'ManualPath
     '
-    Me.TextBox1.Location = New System.Drawing.Point(172, 25)
-    Me.TextBox1.Name = "TextBox1"
-    Me.TextBox1.Size = New System.Drawing.Size(387, 20)
-    Me.TextBox1.TabIndex = 6
+    Me.ManualPath.Location = New System.Drawing.Point(172, 25)
+    Me.ManualPath.Name = "ManualPath"
+    Me.ManualPath.Size = New System.Drawing.Size(387, 20)
+    Me.ManualPath.TabIndex = 6
     '
     'Label3
     '
@@ -174,7 +174,7 @@ Partial Class frm_settings
     '
     'GroupBox2
     '
-    Me.GroupBox2.Controls.Add(Me.Label7)
+    Me.GroupBox2.Controls.Add(Me.GuidanceLabel)
     Me.GroupBox2.Location = New System.Drawing.Point(12, 14)
     Me.GroupBox2.Name = "GroupBox2"
     Me.GroupBox2.Size = New System.Drawing.Size(609, 54)
@@ -182,14 +182,14 @@ Partial Class frm_settings
     Me.GroupBox2.TabStop = False
     Me.GroupBox2.Text = "Guidance"
     '
-    'Label7
+    'GuidanceLabel
     '
-    Me.Label7.AutoSize = True
-    Me.Label7.Location = New System.Drawing.Point(6, 16)
-    Me.Label7.Name = "Label7"
-    Me.Label7.Size = New System.Drawing.Size(57, 13)
-    Me.Label7.TabIndex = 0
-    Me.Label7.Text = "Label Text"
+    Me.GuidanceLabel.AutoSize = True
+    Me.GuidanceLabel.Location = New System.Drawing.Point(6, 16)
+    Me.GuidanceLabel.Name = "GuidanceLabel"
+    Me.GuidanceLabel.Size = New System.Drawing.Size(57, 13)
+    Me.GuidanceLabel.TabIndex = 0
+    Me.GuidanceLabel.Text = "Label Text"
     '
     'frm_settings
     '
@@ -212,17 +212,17 @@ Partial Class frm_settings
   Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
   Friend WithEvents Label2 As System.Windows.Forms.Label
   Friend WithEvents Label1 As System.Windows.Forms.Label
-  Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
-  Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
-  Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+  Friend WithEvents OrganisationPath As System.Windows.Forms.TextBox
+  Friend WithEvents PolicyPath As System.Windows.Forms.TextBox
+  Friend WithEvents ManualPath As System.Windows.Forms.TextBox
   Friend WithEvents Label3 As System.Windows.Forms.Label
-  Friend WithEvents Button2 As System.Windows.Forms.Button
-  Friend WithEvents Button1 As System.Windows.Forms.Button
-  Friend WithEvents Button3 As System.Windows.Forms.Button
-  Friend WithEvents Button5 As System.Windows.Forms.Button
-  Friend WithEvents Button4 As System.Windows.Forms.Button
+  Friend WithEvents ResetButton As System.Windows.Forms.Button
+  Friend WithEvents UpdateButton As System.Windows.Forms.Button
+  Friend WithEvents ManualBrowseButton As System.Windows.Forms.Button
+  Friend WithEvents OrganisationBrowseButton As System.Windows.Forms.Button
+  Friend WithEvents PolicyBrowseButton As System.Windows.Forms.Button
   Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
-  Friend WithEvents Button9 As System.Windows.Forms.Button
+  Friend WithEvents CloseButton As System.Windows.Forms.Button
   Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
-  Friend WithEvents Label7 As System.Windows.Forms.Label
+  Friend WithEvents GuidanceLabel As System.Windows.Forms.Label
 End Class

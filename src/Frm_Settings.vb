@@ -15,13 +15,13 @@ Public Class frm_settings
     InitializeComponent()
 
         Me.Text = "Configure CalriDex" & Chr(153) & " settings"
-        Label7.Text = ("The module below can be used to tell CalriDex" & Chr(153) & " where alternative documents/repositories are located." & ControlChars.CrLf _
+        GuidanceLabel.Text = ("The module below can be used to tell CalriDex" & Chr(153) & " where alternative documents/repositories are located." & ControlChars.CrLf _
         & "The Reset to Defaults button will set the locations back to those at the time of installation.")
 
     Dim loc As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
-    TextBox1.Text = loc.GetValue("QualityManual")
-    TextBox2.Text = loc.GetValue("QualityPolicy")
-    TextBox3.Text = loc.GetValue("QualityOrganisation")
+    ManualPath.Text = loc.GetValue("QualityManual")
+    PolicyPath.Text = loc.GetValue("QualityPolicy")
+    OrganisationPath.Text = loc.GetValue("QualityOrganisation")
     loc.Close()
   End Sub
 
@@ -29,7 +29,7 @@ Public Class frm_settings
     ''' Copies the Default paths into both the text boxes and the Custom key, then regenerates the
     ''' properties file. After this the three edited c* elements equal their d* counterparts.
     ''' </summary>
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub ResetButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton.Click
 
 
         If MsgBox("This will RESET the current path settings to the default. Do you wish to continue?", MsgBoxStyle.YesNo, "Confirm Reset") = MsgBoxResult.Yes Then
@@ -43,16 +43,16 @@ Public Class frm_settings
             ' three defaults must be present.
             Dim vPaths As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Default")
 
-            TextBox1.Text = vPaths.GetValue("QualityManual").ToString
-            TextBox2.Text = vPaths.GetValue("QualityPolicy").ToString
-            TextBox3.Text = vPaths.GetValue("QualityOrganisation").ToString
+            ManualPath.Text = vPaths.GetValue("QualityManual").ToString
+            PolicyPath.Text = vPaths.GetValue("QualityPolicy").ToString
+            OrganisationPath.Text = vPaths.GetValue("QualityOrganisation").ToString
             vPaths.Close()
 
             ' Custom is overwritten before the XML is built so the file records the reset values.
             Dim cPaths As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
-            cPaths.SetValue("QualityManual", TextBox1.Text)
-            cPaths.SetValue("QualityPolicy", TextBox2.Text)
-            cPaths.SetValue("QualityOrganisation", TextBox3.Text)
+            cPaths.SetValue("QualityManual", ManualPath.Text)
+            cPaths.SetValue("QualityPolicy", PolicyPath.Text)
+            cPaths.SetValue("QualityOrganisation", OrganisationPath.Text)
             cPaths.Close()
 
             'Add to registry/properties file.
@@ -157,17 +157,17 @@ Public Class frm_settings
 
             doc.AppendChild(xPrj)
 
-            Dim directory As String = sPath & "\QMS-Properties.xml"
+            Dim propertiesFile As String = sPath & "\QMS-Properties.xml"
             ' This replaces any existing file at that path. Encoding.UTF8 writes a byte-order
             ' mark, matching the UTF-8 declaration.
-            Dim xmltw As System.Xml.XmlTextWriter = New System.Xml.XmlTextWriter(directory, System.Text.Encoding.UTF8)
+            Dim xmltw As System.Xml.XmlTextWriter = New System.Xml.XmlTextWriter(propertiesFile, System.Text.Encoding.UTF8)
 
             ' No Formatting is set on the writer, so the document is written without indentation.
             doc.WriteTo(xmltw)
             xmltw.Close()
 
       MsgBox("Paths Reset.", MsgBoxStyle.Information, "CalriDex" & Chr(153) & "settings updated")
-      ' Only the reset path closes the form itself; the update path relies on Button1's
+      ' Only the reset path closes the form itself; the update path relies on UpdateButton's
       ' DialogResult.
       Close()
     End If
@@ -177,9 +177,9 @@ Public Class frm_settings
   ''' Writes the three text boxes to the Custom key, then regenerates the properties file. Nothing
   ''' is checked, so an empty or nonexistent path is stored as typed.
   ''' </summary>
-  Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+  Private Sub UpdateButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpdateButton.Click
 
-    ' Only Yes proceeds; No and Cancel both leave registry and file untouched. Button1 has
+    ' Only Yes proceeds; No and Cancel both leave registry and file untouched. UpdateButton has
     ' DialogResult OK, so when the form is shown with ShowDialog it closes after this handler
     ' whatever the answer.
     If MsgBox("You are about to update the current project settings. Do you wish to continue?", MsgBoxStyle.YesNoCancel, "CalriDex" & Chr(153) & " Notifcation") = MsgBoxResult.Yes Then
@@ -191,9 +191,9 @@ Public Class frm_settings
             ' The registry must be written before the XML is built, because the c* elements below
             ' read their values back from the Custom key, not from the text boxes.
             Dim cPaths As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom")
-            cPaths.SetValue("QualityManual", TextBox1.Text)
-            cPaths.SetValue("QualityPolicy", TextBox2.Text)
-            cPaths.SetValue("QualityOrganisation", TextBox3.Text)
+            cPaths.SetValue("QualityManual", ManualPath.Text)
+            cPaths.SetValue("QualityPolicy", PolicyPath.Text)
+            cPaths.SetValue("QualityOrganisation", OrganisationPath.Text)
             cPaths.Close()
 
 
@@ -295,8 +295,8 @@ Public Class frm_settings
 
             doc.AppendChild(xPrj)
 
-            Dim directory As String = sPath & "\QMS-Properties.xml"
-            Dim xmltw As System.Xml.XmlTextWriter = New System.Xml.XmlTextWriter(directory, System.Text.Encoding.UTF8)
+            Dim propertiesFile As String = sPath & "\QMS-Properties.xml"
+            Dim xmltw As System.Xml.XmlTextWriter = New System.Xml.XmlTextWriter(propertiesFile, System.Text.Encoding.UTF8)
 
             doc.WriteTo(xmltw)
             xmltw.Close()
@@ -305,30 +305,30 @@ Public Class frm_settings
 
   End Sub
 
-  Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+  Private Sub ManualBrowseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ManualBrowseButton.Click
     ' One dialog serves all three browse buttons, so it opens with whatever file was last picked.
     ' Cancel leaves the text box unchanged.
     If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-      TextBox1.Text = OpenFileDialog1.FileName
+      ManualPath.Text = OpenFileDialog1.FileName
     End If
   End Sub
 
-  Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+  Private Sub PolicyBrowseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PolicyBrowseButton.Click
     If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-      TextBox2.Text = OpenFileDialog1.FileName
+      PolicyPath.Text = OpenFileDialog1.FileName
     End If
   End Sub
 
-  Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
+  Private Sub OrganisationBrowseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OrganisationBrowseButton.Click
     If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
-      TextBox3.Text = OpenFileDialog1.FileName
+      OrganisationPath.Text = OpenFileDialog1.FileName
     End If
   End Sub
 
   ''' <summary>
   ''' Closes without saving; unsaved edits in the text boxes are lost.
   ''' </summary>
-  Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
+  Private Sub CloseButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseButton.Click
     Me.Close()
   End Sub
 End Class

@@ -41,10 +41,10 @@ Public Class SettingsTests
         Dim manual As String = Path.Combine(desktop, "Other Manual.mmap")
         Using New DialogAnswers(Sub(f)
                                     Dim form As ISO_MAPS.frm_settings = CType(f, ISO_MAPS.frm_settings)
-                                    Assert.Equal("", form.TextBox1.Text)
-                                    form.TextBox1.Text = manual
-                                    form.TextBox2.Text = Path.Combine(desktop, "Policy.pdf")
-                                    form.Button1.PerformClick()
+                                    Assert.Equal("", form.ManualPath.Text)
+                                    form.ManualPath.Text = manual
+                                    form.PolicyPath.Text = Path.Combine(desktop, "Policy.pdf")
+                                    form.UpdateButton.PerformClick()
                                 End Sub, DialogAnswers.Yes)
             settings.Execute()
         End Using
@@ -62,7 +62,7 @@ Public Class SettingsTests
     Public Sub ResetToDefaultsPutsTheDefaultPathsBack()
         Dim desktop As String = CreateDesktop(_app, "Acme")
         Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Custom").SetValue("QualityManual", "elsewhere.mmap")
-        Using New DialogAnswers(Sub(f) CType(f, ISO_MAPS.frm_settings).Button2.PerformClick(), DialogAnswers.Yes, DialogAnswers.OK)
+        Using New DialogAnswers(Sub(f) CType(f, ISO_MAPS.frm_settings).ResetButton.PerformClick(), DialogAnswers.Yes, DialogAnswers.OK)
             FindCommand(_app, "_cOqupdateCmd3").Execute()
         End Using
 
