@@ -1,6 +1,5 @@
 Imports Microsoft.Win32
 Public Class frm_create_desktop
-    Dim m_app As Mindjet.MindManager.Interop.Application
 
     Dim DesktopPath, DateCreated, CompName, Author As String
     Dim Qguide As String = "1"
@@ -45,7 +44,6 @@ Public Class frm_create_desktop
         RegKey.SetValue("Path", DesktopPath)
 
         RegKey.SetValue("QGuide", Qguide)
-        Dim Qpath As String = DesktopPath
         RegKey.Close()
         RegKey = Registry.CurrentUser.CreateSubKey("Software\Opti-Q\Application\Paths\Default") ''High Level
         RegKey.SetValue("QualityManual", DesktopPath & "OQ Manual.mmap")
