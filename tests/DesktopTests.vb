@@ -1,7 +1,7 @@
 Imports System.Xml.Linq
 Imports Mindjet.MindManager.Interop
 
-''' <summary>Jobs 5 to 8: the Desktop group.</summary>
+''' <summary>The Desktop group: create, open, delete and archive a desktop.</summary>
 Public Class DesktopTests
     Private ReadOnly _app As Application
 

@@ -1,6 +1,6 @@
 Imports Mindjet.MindManager.Interop
 
-''' <summary>Jobs 9 to 13: the Documents group, on a desktop made with Create.</summary>
+''' <summary>The Documents group, on a desktop made with Create.</summary>
 Public Class DocumentsTests
     Private ReadOnly _app As Application
     Private ReadOnly _desktop As String

@@ -1,7 +1,7 @@
 Imports Extensibility
 Imports Mindjet.MindManager.Interop
 
-''' <summary>Job 1 and 18: loading the add-in into the host, and unloading it.</summary>
+''' <summary>Loading the add-in into the host, and unloading it.</summary>
 Public Class LoadTests
 
     Public Sub New()

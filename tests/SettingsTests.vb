@@ -1,7 +1,7 @@
 Imports System.Xml.Linq
 Imports Mindjet.MindManager.Interop
 
-''' <summary>Jobs 14 and 15: the Quick Guide toggle and Settings in the About drop-down.</summary>
+''' <summary>The Quick Guide toggle and Settings in the About drop-down.</summary>
 Public Class SettingsTests
     Private ReadOnly _app As Application
 

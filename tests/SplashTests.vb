@@ -4,7 +4,7 @@ Imports Extensibility
 Imports ISO_MAPS
 Imports Mindjet.MindManager.Interop
 
-''' <summary>Jobs 2 to 4: the splash and About form, the licence key and the splash's links.</summary>
+''' <summary>The splash and About form, the licence key and the splash's links.</summary>
 Public Class SplashTests
 
     Public Sub New()

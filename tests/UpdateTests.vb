@@ -4,7 +4,7 @@ Imports System.Threading
 Imports ISO_MAPS
 Imports Mindjet.MindManager.Interop
 
-''' <summary>Jobs 16 and 17: the web links of the About drop-down and the update check.</summary>
+''' <summary>The web links of the About drop-down and the update check.</summary>
 Public Class UpdateTests
     Implements IDisposable
     Private ReadOnly _listener As New TcpListener(IPAddress.Loopback, 0)
