@@ -26,7 +26,7 @@ Namespace ISO_Ribbon_Data
                 Dim reportsGroup As Mindjet.MindManager.Interop.RibbonGroup = Ribbons.CreateGroupTab(imRibbon, "Reports", "urn:ISO_Map_Ribbon_Tab_Reports")
 
                 ' Command names here are "CreateReport", "OpenReport" and "DeleteReport", not the
-                ' field names as in iso_ribbon_help.
+                ' field names.
                 Me.createIMreports = Me.m_app.Commands.Add("ISO_MAPS.Connect", "CreateReport")
                 Me.createIMreports.LargeImagePath = IMresource & "\Application Icons\NewReport.png"
                 Me.createIMreports.BasicCommand = True
