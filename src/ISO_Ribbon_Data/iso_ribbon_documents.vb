@@ -13,7 +13,6 @@ Class iso_ribbon_documents
     Dim DesktopPath As String
     Dim CustomPath As String
     Dim cDoc As Document
-    Dim aTopic As Topic
 
 
     ''' <summary>
